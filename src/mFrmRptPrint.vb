@@ -1,0 +1,38 @@
+''' <summary>
+''' 帳票の出力：読込み時に RptSK5019_Out を作って実行し、gintPrintType 1 は画面に表示、
+''' 2 は gstrPrinterNm のプリンターへ即印字、3 は gobjCommDB.mstrCSV_Write_File_Name へ PDF。
+''' </summary>
+Public Class mFrmRptPrint
+    Inherits Form
+    Private ReadOnly mViewer As New DataDynamics.ActiveReports.Document.Viewer With {.Dock = DockStyle.Fill}
+
+    Public Sub New()
+        Text = gstrPGMID & " " & Replace(Replace(gHeaderTitle, "　", ""), " ", "")
+        ClientSize = New Size(1000, 720)
+        StartPosition = FormStartPosition.CenterScreen
+        Controls.Add(mViewer)
+    End Sub
+
+    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
+        Dim rpt As New RptSK5019_Out
+        rpt.Run()
+        Select Case gintPrintType
+            Case 1
+                mViewer.Document = rpt.Document
+            Case 2
+                rpt.Document.Print(gstrPrinterNm)
+            Case 3
+                rpt.Document.ExportPdf(gobjCommDB.mstrCSV_Write_File_Name)
+        End Select
+    End Sub
+
+    Protected Overrides Sub OnShown(ByVal e As EventArgs)
+        MyBase.OnShown(e)
+        If gintPrintType = 1 Then
+            mViewer.Focus()
+        Else
+            Close()
+        End If
+    End Sub
+End Class

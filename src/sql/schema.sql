@@ -1,0 +1,82 @@
+-- SK5019 database: the tables the program reads, and the texts of the messages it shows.
+DROP TABLE IF EXISTS URTZM, URTZT, TENPOMF, TANTOMF, SYSTM, MSGMF;
+
+-- Sales lines, summed by Frm集計明細.
+CREATE TABLE URTZM (
+    KAISYA  INTEGER NOT NULL,
+    TENPO   INTEGER NOT NULL,
+    TANTO   INTEGER NOT NULL DEFAULT 0,
+    S_DATE  INTEGER NOT NULL,
+    KOSU    NUMERIC(13,2) NOT NULL DEFAULT 0,
+    URKEI   NUMERIC(13,0) NOT NULL DEFAULT 0,
+    DELDATE INTEGER NOT NULL DEFAULT 0,
+    DBNRI   INTEGER NOT NULL DEFAULT 0,
+    BUNRI   INTEGER NOT NULL DEFAULT 0,
+    BUMON   INTEGER NOT NULL DEFAULT 0,
+    SIIRE   INTEGER NOT NULL DEFAULT 0,
+    MAKER   BIGINT  NOT NULL DEFAULT 0,
+    CLASS   INTEGER NOT NULL DEFAULT 0,
+    SYOHN   BIGINT  NOT NULL DEFAULT 0,
+    TOKUI   BIGINT  NOT NULL DEFAULT 0,
+    ITAKU   INTEGER NOT NULL DEFAULT 0,
+    REPORT  INTEGER NOT NULL DEFAULT 0,
+    REGI    INTEGER NOT NULL DEFAULT 0
+);
+CREATE INDEX urtzm_idx_1 ON URTZM (KAISYA, S_DATE, TENPO, TANTO);
+
+-- Daily totals; KUBN 1 and 2 carry customer counts in DATA1.
+CREATE TABLE URTZT (
+    KAISYA  INTEGER NOT NULL,
+    TENPO   INTEGER NOT NULL,
+    TANTO   INTEGER NOT NULL DEFAULT 0,
+    S_DATE  INTEGER NOT NULL,
+    KUBN    INTEGER NOT NULL,
+    DATA1   INTEGER NOT NULL DEFAULT 0,
+    DELDATE INTEGER NOT NULL DEFAULT 0,
+    DKUBN   INTEGER NOT NULL DEFAULT 0
+);
+
+CREATE TABLE TENPOMF (
+    KAISYA INTEGER NOT NULL,
+    TENPO  INTEGER NOT NULL,
+    NAME   VARCHAR(40) NOT NULL,
+    PRIMARY KEY (KAISYA, TENPO)
+);
+
+CREATE TABLE TANTOMF (
+    KAISYA INTEGER NOT NULL,
+    TANTO  BIGINT  NOT NULL,
+    TENPO  INTEGER NOT NULL,
+    NAME   VARCHAR(40) NOT NULL,
+    PRIMARY KEY (KAISYA, TANTO)
+);
+
+-- 期首 (first month of the business year) and 締日 (closing day, 0 = month end).
+CREATE TABLE SYSTM (
+    KAISYA INTEGER PRIMARY KEY,
+    HAJIME INTEGER NOT NULL,
+    SIME   INTEGER NOT NULL
+);
+
+CREATE TABLE MSGMF (
+    MSGNO INTEGER PRIMARY KEY,
+    MSG   VARCHAR(80) NOT NULL
+);
+
+INSERT INTO SYSTM VALUES (1, 4, 0);
+INSERT INTO MSGMF VALUES
+    (15, '対象データがありません。'),
+    (17, '入力内容に誤りがあります。'),
+    (20, '書出しでエラーが発生しました。'),
+    (21, 'ファイルに書き込めません。再度実行してください。'),
+    (22, 'ＣＳＶ書出しを中止しました。'),
+    (23, 'ＰＤＦ書出しを中止しました。'),
+    (24, '即印字開始'),
+    (25, '即印字終了'),
+    (26, 'ＣＳＶ書出し開始'),
+    (27, 'ＣＳＶ書出し終了'),
+    (28, 'ＰＤＦ書出し開始'),
+    (29, 'ＰＤＦ書出し中'),
+    (37, '実行準備中です。'),
+    (87, '該当データ無し'),
+    (90, '画面定義ファイルが読み込めません。');
