@@ -62,11 +62,13 @@ Namespace Frm集計明細
             Next
         End Sub
 
-        Protected Overrides Sub OnShown(ByVal e As EventArgs)
-            MyBase.OnShown(e)
-            Refresh()
-            sub集計()
-            Close()
+        '   表示されるたびに集計して閉じる
+        Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+            MyBase.OnVisibleChanged(e)
+            If Visible Then BeginInvoke(New MethodInvoker(Sub()
+                                                               sub集計()
+                                                               Close()
+                                                           End Sub))
         End Sub
 
         Private Sub sub集計()
