@@ -25,7 +25,6 @@ Partial Class mFrmSK5019
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
         Me.ClientSize = New System.Drawing.Size(104, 19)
         Me.ControlBox = False
-        Me.Enabled = False
         Me.ForeColor = System.Drawing.Color.White
         Me.KeyPreview = True
         Me.MaximizeBox = False

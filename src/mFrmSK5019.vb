@@ -4,8 +4,8 @@ Imports System.IO
 Imports System.Text
 
 ''' <summary>
-''' Hidden host form: the designer makes it disabled, 104×19, with no control box and no taskbar
-''' entry. The user works in gFrmプリント範囲, which Shown opens modally; closing that dialog closes this
+''' Hidden host form: the designer makes it 104×19, with no control box and no taskbar entry (it
+''' stays enabled, since Mono ignores Close on a disabled form). The user works in gFrmプリント範囲, which Shown opens modally; closing that dialog closes this
 ''' form and ends the program.
 ''' </summary>
 Public Class mFrmSK5019
@@ -20,9 +20,10 @@ Public Class mFrmSK5019
     '-------------------------------------------------------------------------------
     <STAThread()> _
     Public Shared Sub Main()
-        ' Application.Run returns when this form closes, so the Me.Close after the print dialog in
-        ' Shown is what ends the process.
-        Application.Run(New mFrmSK5019())
+        ' ShowDialog returns when this form closes, so the Me.Close after the print dialog in Shown
+        ' is what ends the process. (Under Mono, Application.Run never ends once the form was closed
+        ' inside its own Shown.)
+        Call New mFrmSK5019().ShowDialog()
     End Sub
 
     '-------------------------------------------------------------------------------
@@ -239,6 +240,8 @@ Public Class mFrmSK5019
     '   画面遷移設定
     '======================================================================================
     Private Sub FrmSK5019_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+        ' Mono raises Shown even after Load closed the form (message 90); there is nothing to show.
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
 
         ' All output work runs in these handlers, which the print form raises while its dialog is
         ' open. They must be attached before ShowDialog below.

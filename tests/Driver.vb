@@ -1,0 +1,139 @@
+Imports System.Data.OracleClient
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports SK5019
+
+''' <summary>
+''' Starts the program in this process as its Main does, on an STA thread, and plays a script on
+''' that thread: each step runs once its condition holds, also while the program sits in one of its
+''' modal dialogs. The program's module starts afresh for each run.
+''' </summary>
+Friend Class Driver
+    Private ReadOnly mSteps As New List(Of KeyValuePair(Of Func(Of Boolean), Action))
+    Public Shared ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
+    Public Shared ReadOnly DefinitionFile As String = Path.Combine(Folder, "INI", "SK5019_週別売上一覧表.xml")
+    Public Shared ReadOnly SettingsFile As String = Path.Combine(Folder, "INI", "NNS_MATE.xml")
+
+    ''' <summary>Puts the shipped settings back and removes the screen definition, so it is written anew.</summary>
+    Public Sub New(Optional ByVal blnKeepDefinition As Boolean = False)
+        File.Copy(Path.Combine(Folder, "shipped", "INI", "NNS_MATE.xml"), SettingsFile, True)
+        If Not blnKeepDefinition Then File.Delete(DefinitionFile)
+    End Sub
+
+    Public Function [When](ByVal cond As Func(Of Boolean), ByVal act As Action) As Driver
+        mSteps.Add(New KeyValuePair(Of Func(Of Boolean), Action)(cond, act))
+        Return Me
+    End Function
+
+    ''' <summary>When the print screen is up with no dialog over it.</summary>
+    Public Function OnScreen(ByVal act As Action) As Driver
+        Return [When](Function() gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.Visible AndAlso VisibleForms().Count = 2, act)
+    End Function
+
+    ''' <summary>When a message box is open: hands its text on and closes it.</summary>
+    Public Function OnMessage(ByVal act As Action(Of String)) As Driver
+        Return [When](Function() OpenForm("MessageBoxForm") IsNot Nothing,
+                      Sub()
+                          Dim frm As Form = OpenForm("MessageBoxForm")
+                          Dim strText As String = CStr(frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm))
+                          frm.Close()
+                          act(strText)
+                      End Sub)
+    End Function
+
+    ''' <summary>When the save dialog is open: types strFile and saves, or cancels when it is Nothing.</summary>
+    Public Function OnSaveDialog(ByVal strFile As String) As Driver
+        Return [When](Function() OpenForm("DialogForm") IsNot Nothing,
+                      Sub()
+                          Dim frm As Form = OpenForm("DialogForm")
+                          Dim dlg As Object = frm.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)
+                          Dim fld = Function(strName As String) dlg.GetType().BaseType.GetField(strName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg)
+                          If strFile Is Nothing Then
+                              CType(fld("cancelButton"), Button).PerformClick()
+                          Else
+                              CType(fld("fileNameComboBox"), ComboBox).Text = strFile
+                              CType(fld("openSaveButton"), Button).PerformClick()
+                          End If
+                      End Sub)
+    End Function
+
+    Public Shared Function VisibleForms() As List(Of Form)
+        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+    End Function
+
+    Public Shared Function OpenForm(ByVal strType As String) As Form
+        Return VisibleForms().FirstOrDefault(Function(f) f.GetType().Name = strType)
+    End Function
+
+    ''' <summary>Types function key n on the print screen (13..24 with Shift).</summary>
+    Public Shared Sub Key(ByVal intKey As Integer)
+        Dim k As Keys = CType(Keys.F1 + (intKey - 1) Mod 12, Keys) Or If(intKey > 12, Keys.Shift, Keys.None)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(gFrmプリント範囲, {New KeyEventArgs(k)})
+    End Sub
+
+    Public Shared Function Message() As String
+        Return gFrmプリント範囲.CntFP.Controls.OfType(Of Label)().First().Text
+    End Function
+
+    Public Sub Run(Optional ByVal intSeconds As Integer = 90)
+        Dim ex As Exception = Nothing
+        Dim intDone As Integer = 0
+        Dim thread As New Thread(
+            Sub()
+                Try
+                    GetType(ModSK5019_Main).TypeInitializer.Invoke(Nothing, Nothing)
+                    Dim sw As Stopwatch = Stopwatch.StartNew()
+                    Dim tmr As New Windows.Forms.Timer With {.Interval = 50}
+                    AddHandler tmr.Tick,
+                        Sub()
+                            If ex Is Nothing AndAlso sw.Elapsed.TotalSeconds > intSeconds Then ex = New TimeoutException("step " & intDone & " never came; open: " & String.Join(", ", VisibleForms().Select(Function(f) f.GetType().Name)))
+                            If ex IsNot Nothing Then
+                                tmr.Stop()
+                                Application.Exit()
+                            ElseIf intDone < mSteps.Count AndAlso mSteps(intDone).Key.Invoke() Then
+                                intDone += 1
+                                Try
+                                    mSteps(intDone - 1).Value.Invoke()
+                                Catch e As Exception
+                                    If ex Is Nothing Then ex = e
+                                End Try
+                            End If
+                        End Sub
+                    tmr.Start()
+                    mFrmSK5019.Main()
+                    tmr.Dispose()
+                Catch e As Exception
+                    If ex Is Nothing Then ex = e
+                End Try
+            End Sub)
+        thread.SetApartmentState(ApartmentState.STA)
+        thread.Start()
+        thread.Join()
+        If ex IsNot Nothing Then Throw New Exception("the program's run failed", ex)
+        Assert.Equal(mSteps.Count, intDone)
+    End Sub
+End Class
+
+''' <summary>The test database: rows the tests put in, through the Oracle stand-in.</summary>
+Friend Module Db
+    Public Sub Exec(ByVal ParamArray strSQL() As String)
+        Dim db As New clsCommDB.mclsCommDB With {.mstrPATH = Driver.Folder & "shipped"}
+        db.pfc共通開始()
+        db.pfcDBOpen()
+        For Each s As String In strSQL
+            Using cmd As New OracleCommand(s, db.mcnnMate)
+                cmd.ExecuteNonQuery()
+            End Using
+        Next
+        db.mcnnMate.Close()
+    End Sub
+
+    ''' <summary>Two stores with two staff each, the system master, no sales.</summary>
+    Public Sub Masters()
+        Exec("DELETE FROM URTZM", "DELETE FROM URTZT", "DELETE FROM TENPOMF", "DELETE FROM TANTOMF", "DELETE FROM SYSTM",
+             "INSERT INTO SYSTM VALUES (1, 4, 0)",
+             "INSERT INTO TENPOMF VALUES (1, 1, '本店'), (1, 2, '駅前店')",
+             "INSERT INTO TANTOMF VALUES (1, 101, 1, '山田'), (1, 102, 1, '佐藤'), (1, 201, 2, '鈴木'), (1, 202, 2, '高橋')")
+    End Sub
+End Module
