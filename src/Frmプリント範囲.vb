@@ -125,7 +125,10 @@ Namespace Frmプリント範囲
                     Dim intItem As Integer = i
                     txt.Visible = False
                     AddHandler txt.Enter, Sub() subMsg(gudt項目Data(intItem).mstrMemo1)
-                    AddHandler txt.Validating, Sub(sender, e) e.Cancel = Not fnc項目チェック(intItem)
+                    AddHandler txt.Validating, Sub(sender, e)
+                                                  mblnERR_On = Not fnc項目チェック(intItem)
+                                                  e.Cancel = mblnERR_On
+                                              End Sub
                     Controls.Add(txt)
                 Next
             Next
@@ -220,7 +223,6 @@ Namespace Frmプリント範囲
                     blnOK = IsNumeric(mtxtTo(i).Text) AndAlso CDec(mtxtFrom(i).Text) <= CDec(mtxtTo(i).Text)
                 End If
             End If
-            mblnERR_On = Not blnOK
             If Not blnOK Then subMsg(gudt項目Data(i).mstrMemo1)
             Return blnOK
         End Function
@@ -248,12 +250,7 @@ Namespace Frmプリント範囲
         '   キー n を、入力項目を確かめてから呼び出し元へ
         Private Sub subFkey_Out(ByVal intKey As Integer)
             If Not Fkey(intKey) Then Return
-            For i As Integer = 1 To 15
-                If Not fnc項目チェック(i) Then
-                    mtxtFrom(i).Focus()
-                    Exit For
-                End If
-            Next
+            mblnERR_On = Not Enumerable.Range(1, 15).All(AddressOf fnc項目チェック)
             RaiseEvent Frmプリント範囲_Out(intKey)
         End Sub
     End Class

@@ -21,6 +21,18 @@ Friend Class Driver
         If Not blnKeepDefinition Then File.Delete(DefinitionFile)
     End Sub
 
+    ''' <summary>Edits the screen definition file (Shift_JIS); a first start writes the defaults.</summary>
+    Public Shared Sub EditDefinition(ByVal edit As Func(Of String, String))
+        If Not File.Exists(DefinitionFile) Then Call New Driver().OnScreen(Sub() Key(1)).Run()
+        Dim enc As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
+        File.WriteAllText(DefinitionFile, edit(File.ReadAllText(DefinitionFile, enc)), enc)
+    End Sub
+
+    Public Shared Sub EditSettings(ByVal strField As String, ByVal strValue As String)
+        Dim strText As String = File.ReadAllText(SettingsFile)
+        File.WriteAllText(SettingsFile, Text.RegularExpressions.Regex.Replace(strText, "<" & strField & ">[^<]*<", "<" & strField & ">" & strValue & "<"))
+    End Sub
+
     Public Function [When](ByVal cond As Func(Of Boolean), ByVal act As Action) As Driver
         mSteps.Add(New KeyValuePair(Of Func(Of Boolean), Action)(cond, act))
         Return Me
