@@ -70,6 +70,22 @@ Friend Class Driver
                       End Sub)
     End Function
 
+    ''' <summary>When the report is on screen: hands on the texts of its pages, then closes it.</summary>
+    Public Function OnReport(ByVal act As Action(Of List(Of String()))) As Driver
+        Return [When](Function() OpenForm("mFrmRptPrint") IsNot Nothing,
+                      Sub()
+                          Dim frm As Form = OpenForm("mFrmRptPrint")
+                          Dim doc = frm.Controls.OfType(Of DataDynamics.ActiveReports.Document.Viewer)().First().Document
+                          act(doc.Pages.Select(Function(p) p.Items.Where(Function(i) i.Kind = 1).Select(Function(i) i.Text).ToArray()).ToList())
+                          frm.Close()
+                      End Sub)
+    End Function
+
+    ''' <summary>A table's rows, the given columns joined by "/", for comparing.</summary>
+    Public Shared Function Rows(ByVal dtb As DataTable, ByVal ParamArray strCols() As String) As String()
+        Return dtb.Rows.Cast(Of DataRow)().Select(Function(r) String.Join("/", strCols.Select(Function(c) CDec(r(c)).ToString("0.##")))).ToArray()
+    End Function
+
     Public Shared Function VisibleForms() As List(Of Form)
         Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
     End Function
@@ -96,25 +112,33 @@ Friend Class Driver
                 Try
                     GetType(ModSK5019_Main).TypeInitializer.Invoke(Nothing, Nothing)
                     Dim sw As Stopwatch = Stopwatch.StartNew()
-                    Dim tmr As New Windows.Forms.Timer With {.Interval = 50}
-                    AddHandler tmr.Tick,
+                    ' Mono does not fire a timer again while its Tick runs, so each step hands the
+                    ' script on to a new timer before it runs (it may open a modal dialog).
+                    Dim startTimer As Action = Nothing
+                    startTimer =
                         Sub()
-                            If ex Is Nothing AndAlso sw.Elapsed.TotalSeconds > intSeconds Then ex = New TimeoutException("step " & intDone & " never came; open: " & String.Join(", ", VisibleForms().Select(Function(f) f.GetType().Name)))
-                            If ex IsNot Nothing Then
-                                tmr.Stop()
-                                Application.Exit()
-                            ElseIf intDone < mSteps.Count AndAlso mSteps(intDone).Key.Invoke() Then
-                                intDone += 1
-                                Try
-                                    mSteps(intDone - 1).Value.Invoke()
-                                Catch e As Exception
-                                    If ex Is Nothing Then ex = e
-                                End Try
-                            End If
+                            Dim tmr As New Windows.Forms.Timer With {.Interval = 50}
+                            AddHandler tmr.Tick,
+                                Sub()
+                                    If ex Is Nothing AndAlso sw.Elapsed.TotalSeconds > intSeconds Then ex = New TimeoutException("step " & intDone & " never came; open: " & String.Join(", ", VisibleForms().Select(Function(f) f.GetType().Name)))
+                                    If ex IsNot Nothing Then
+                                        tmr.Stop()
+                                        Application.Exit()
+                                    ElseIf intDone < mSteps.Count AndAlso mSteps(intDone).Key.Invoke() Then
+                                        tmr.Stop()
+                                        intDone += 1
+                                        startTimer()
+                                        Try
+                                            mSteps(intDone - 1).Value.Invoke()
+                                        Catch e As Exception
+                                            If ex Is Nothing Then ex = e
+                                        End Try
+                                    End If
+                                End Sub
+                            tmr.Start()
                         End Sub
-                    tmr.Start()
+                    startTimer()
                     mFrmSK5019.Main()
-                    tmr.Dispose()
                 Catch e As Exception
                     If ex Is Nothing Then ex = e
                 End Try
@@ -139,6 +163,24 @@ Friend Module Db
             End Using
         Next
         db.mcnnMate.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Sales and customers of the two stores over the four weeks up to base date 2026/12/16 (Sunday
+    ''' starts the week: 11/22, 11/29, 12/06, 12/13), and rows outside them.
+    ''' </summary>
+    Public Sub Sales()
+        Masters()
+        Exec("INSERT INTO URTZM (KAISYA, TENPO, TANTO, S_DATE, KOSU, URKEI) VALUES " &
+             "(1, 1, 101, 20261123, 10, 10000), (1, 1, 101, 20261124, 5, 6000), (1, 1, 102, 20261124, 3, 3000), " &
+             "(1, 2, 201, 20261201, 8, 8000), (1, 1, 101, 20261207, 4, 4400), (1, 2, 202, 20261210, 6, 7000), " &
+             "(1, 1, 102, 20261214, 7, 7700), (1, 2, 201, 20261216, 2, 2500), (1, 1, 101, 20261220, 100, 100000), " &
+             "(1, 1, 101, 20261121, 100, 100000)",
+             "INSERT INTO URTZT (KAISYA, TENPO, TANTO, S_DATE, KUBN, DATA1, DKUBN) VALUES " &
+             "(1, 1, 101, 20261123, 1, 4, 0), (1, 1, 101, 20261124, 2, 2, 0), (1, 1, 102, 20261124, 1, 1, 0), " &
+             "(1, 1, 101, 20261124, 3, 9, 0), (1, 1, 101, 20261124, 1, 9, 1), (1, 2, 201, 20261201, 1, 3, 0), " &
+             "(1, 1, 101, 20261207, 1, 2, 0), (1, 2, 202, 20261210, 2, 3, 0), (1, 1, 102, 20261214, 1, 2, 0), " &
+             "(1, 2, 201, 20261216, 1, 1, 0), (1, 1, 101, 20261220, 1, 50, 0)")
     End Sub
 
     ''' <summary>Two stores with two staff each, the system master, no sales.</summary>
