@@ -62,7 +62,7 @@ Namespace DataDynamics.ActiveReports.Document
         Public PageSize As New Size(827, 1169)
         Public ReadOnly Pages As New List(Of Page)
 
-        '   プリンターへ（空はデフォルトプリンター）、A4横、ダイアログ無し
+        '   プリンターへ（空はデフォルトプリンター）、A4横、ダイアログ無し。文字は画像にして送る
         Public Sub Print(ByVal strPrinter As String)
             Using doc As New PrintDocument
                 If Not String.IsNullOrEmpty(strPrinter) Then doc.PrinterSettings.PrinterName = strPrinter
@@ -72,7 +72,9 @@ Namespace DataDynamics.ActiveReports.Document
                 Next
                 Dim intPage As Integer = 0
                 AddHandler doc.PrintPage, Sub(sender, e)
-                                              Pages(intPage).Draw(e.Graphics, PageSize, 1)
+                                              Using bmp As Bitmap = Pages(intPage).ToBitmap(PageSize, 2)
+                                                  e.Graphics.DrawImage(bmp, 0, 0, PageSize.Width, PageSize.Height)
+                                              End Using
                                               intPage += 1
                                               e.HasMorePages = intPage < Pages.Count
                                           End Sub
