@@ -91,27 +91,19 @@ Namespace clsCommDB
         End Function
 
         Public Sub pfcGetSysdate()
-            Using cmd As New OracleCommand("SELECT TO_CHAR(NOW(), 'YYYYMMDD'), TO_CHAR(NOW(), 'HH24MISS')", mcnnMate)
-                Using rdr As OracleDataReader = cmd.ExecuteReader()
-                    rdr.Read()
-                    mintSYSDATE = CInt(rdr.GetString(0))
-                    mintSYSDATE_Time = CInt(rdr.GetString(1))
-                End Using
-            End Using
+            Dim objRow() As Object = clsMasterBase.fncFirstRow(mcnnMate, "SELECT TO_CHAR(NOW(), 'YYYYMMDD'), TO_CHAR(NOW(), 'HH24MISS')")
+            mintSYSDATE = CInt(objRow(0))
+            mintSYSDATE_Time = CInt(objRow(1))
         End Sub
 
         '   メッセージマスタから intFrom..intTo の最初の文言を mstrMsg_1 へ
         Public Function FncGET_MSG(ByVal intFrom As Integer, ByVal intTo As Integer) As Boolean
             mstrMsg_1 = ""
             Try
-                Using cmd As New OracleCommand("SELECT MSG FROM MSGMF WHERE MSGNO BETWEEN :msg_from AND :msg_to ORDER BY MSGNO", mcnnMate)
-                    cmd.Parameters.AddWithValue("msg_from", intFrom)
-                    cmd.Parameters.AddWithValue("msg_to", intTo)
-                    Using rdr As OracleDataReader = cmd.ExecuteReader()
-                        If Not rdr.Read() Then Return False
-                        mstrMsg_1 = rdr.GetString(0)
-                    End Using
-                End Using
+                Dim objRow() As Object = clsMasterBase.fncFirstRow(mcnnMate, "SELECT MSG FROM MSGMF WHERE MSGNO BETWEEN :msg_from AND :msg_to ORDER BY MSGNO",
+                                                                   "msg_from", intFrom, "msg_to", intTo)
+                If objRow Is Nothing Then Return False
+                mstrMsg_1 = CStr(objRow(0))
                 Return True
             Catch ex As Exception
                 Return False

@@ -4,6 +4,21 @@ Imports System.Data.OracleClient
 Public MustInherit Class clsMasterBase
     Public mcnnMate As OracleConnection
     Public mobjcommDB As clsCommDB.mclsCommDB
+
+    ''' <summary>The first row of strSQL, its parameters given as name, value, ...; Nothing when there is none.</summary>
+    Friend Shared Function fncFirstRow(ByVal cnn As OracleConnection, ByVal strSQL As String, ByVal ParamArray objParams() As Object) As Object()
+        Using cmd As New OracleCommand(strSQL, cnn)
+            For i As Integer = 0 To objParams.Length - 1 Step 2
+                cmd.Parameters.AddWithValue(CStr(objParams(i)), objParams(i + 1))
+            Next
+            Using rdr As OracleDataReader = cmd.ExecuteReader()
+                If Not rdr.Read() Then Return Nothing
+                Dim objRow(rdr.FieldCount - 1) As Object
+                rdr.GetValues(objRow)
+                Return objRow
+            End Using
+        End Using
+    End Function
 End Class
 
 '   一覧表用のマスタクラス：このプログラムでは接続を受け取るだけ
@@ -34,14 +49,10 @@ Namespace clsTENPO
 
         '   (会社, 店舗) の名称を mstrTENPO_Name へ。無ければ False
         Public Function fncTENPO_Check() As Boolean
-            Using cmd As New OracleCommand("SELECT NAME FROM TENPOMF WHERE KAISYA = :kaisya AND TENPO = :tenpo", mcnnMate)
-                cmd.Parameters.AddWithValue("kaisya", mintKAISYA)
-                cmd.Parameters.AddWithValue("tenpo", mintCD)
-                Using rdr As OracleDataReader = cmd.ExecuteReader()
-                    If Not rdr.Read() Then Return False
-                    mstrTENPO_Name = rdr.GetString(0)
-                End Using
-            End Using
+            Dim objRow() As Object = fncFirstRow(mcnnMate, "SELECT NAME FROM TENPOMF WHERE KAISYA = :kaisya AND TENPO = :tenpo",
+                                                 "kaisya", mintKAISYA, "tenpo", mintCD)
+            If objRow Is Nothing Then Return False
+            mstrTENPO_Name = CStr(objRow(0))
             Return True
         End Function
     End Class
@@ -63,14 +74,10 @@ Namespace clsSYSTM
         End Sub
 
         Public Function fncシステム_get() As Boolean
-            Using cmd As New OracleCommand("SELECT HAJIME, SIME FROM SYSTM WHERE KAISYA = :kaisya", mcnnMate)
-                cmd.Parameters.AddWithValue("kaisya", mudtSYSTM(0).mintKAISYA)
-                Using rdr As OracleDataReader = cmd.ExecuteReader()
-                    If Not rdr.Read() Then Return False
-                    mudtSYSTM(0).mintHAJIME = rdr.GetInt32(0)
-                    mudtSYSTM(0).mintSIME = rdr.GetInt32(1)
-                End Using
-            End Using
+            Dim objRow() As Object = fncFirstRow(mcnnMate, "SELECT HAJIME, SIME FROM SYSTM WHERE KAISYA = :kaisya", "kaisya", mudtSYSTM(0).mintKAISYA)
+            If objRow Is Nothing Then Return False
+            mudtSYSTM(0).mintHAJIME = CInt(objRow(0))
+            mudtSYSTM(0).mintSIME = CInt(objRow(1))
             Return True
         End Function
     End Class

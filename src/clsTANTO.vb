@@ -10,14 +10,10 @@ Namespace clsTANTO
 
         '   (会社, 担当者) の名称を mstrTANTO_Name へ。無ければ False
         Public Function fncTANTO_Check() As Boolean
-            Using cmd As New OracleCommand("SELECT NAME FROM TANTOMF WHERE KAISYA = :kaisya AND TANTO = :tanto", mcnnMate)
-                cmd.Parameters.AddWithValue("kaisya", mintKAISYA)
-                cmd.Parameters.AddWithValue("tanto", mlngCD)
-                Using rdr As OracleDataReader = cmd.ExecuteReader()
-                    If Not rdr.Read() Then Return False
-                    mstrTANTO_Name = rdr.GetString(0)
-                End Using
-            End Using
+            Dim objRow() As Object = fncFirstRow(mcnnMate, "SELECT NAME FROM TANTOMF WHERE KAISYA = :kaisya AND TANTO = :tanto",
+                                                 "kaisya", mintKAISYA, "tanto", mlngCD)
+            If objRow Is Nothing Then Return False
+            mstrTANTO_Name = CStr(objRow(0))
             Return True
         End Function
 

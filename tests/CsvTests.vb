@@ -11,28 +11,11 @@ Public Class CsvTests
         Return strFolder
     End Function
 
-    ''' <summary>F8 on the screen, the save dialog answered with strFile (Nothing cancels); hands on the message.</summary>
-    Private Shared Function RunF8(ByVal setup As Action, ByVal strFile As String, Optional ByVal drv As Driver = Nothing) As String
-        Dim strMsg As String = Nothing
-        Call If(drv, New Driver()).OnScreen(
-            Sub()
-                gFrmプリント範囲.txt日付From.Text = "2026/12/16"
-                setup()
-                Driver.Key(8)
-            End Sub).OnSaveDialog(strFile).OnScreen(
-            Sub()
-                strMsg = Driver.Message()
-                Driver.Key(1)
-            End Sub).Run()
-        Return strMsg
-    End Function
-
     <Fact>
     Public Sub F8_店別_WritesTitleHeadingAndLines_AndF1KeepsTheFolder()
         Db.Sales()
         Dim strFolder As String = NewFolder()
-        Dim strMsg As String = RunF8(Sub()
-                                     End Sub, Path.Combine(strFolder, "weekly"))
+        Dim strMsg As String = New Driver().RunSaveKey(8, Path.Combine(strFolder, "weekly"))
         Assert.Equal("ＣＳＶ書出し終了", strMsg)
         Dim lines() As String = File.ReadAllText(Path.Combine(strFolder, "weekly.CSV"), Shift_JIS).Split({vbCrLf}, StringSplitOptions.None)
         Assert.Equal("週別売上一覧表(SK5019)", lines(0))
@@ -48,7 +31,7 @@ Public Class CsvTests
     Public Sub F8_担当者別_WritesStaffLinesAndStaffTotals()
         Db.Sales()
         Dim strFile As String = Path.Combine(NewFolder(), "staff.csv")
-        RunF8(Sub() gFrmプリント範囲.rbn1_2.Checked = True, strFile)
+        Call New Driver().RunSaveKey(8, strFile, Sub() Driver.Frm.rbn1_2.Checked = True)
         Dim lines() As String = File.ReadAllLines(strFile, Shift_JIS)
         Assert.StartsWith("店舗,店舗名称,担当者,担当者名称,20261122-20261128＿日数,", lines(1))
         Assert.Equal("1,本店,101,山田,2,2.50,16000,8000,0,0,0,0,1,2.00,4400,4400,0,0,0,0,", lines(2))
@@ -61,8 +44,7 @@ Public Class CsvTests
         Dim strFolder As String = NewFolder()
         Dim drv As New Driver()
         Driver.EditSettings("XmlCSV_WRITE_PATHLast", strFolder)
-        Assert.Equal("ＣＳＶ書出しを中止しました。", RunF8(Sub()
-                                                         End Sub, Nothing, drv))
+        Assert.Equal("ＣＳＶ書出しを中止しました。", drv.RunSaveKey(8, Nothing))
         Assert.Empty(Directory.GetFiles(strFolder))
     End Sub
 End Class

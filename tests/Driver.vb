@@ -33,6 +33,30 @@ Friend Class Driver
         File.WriteAllText(SettingsFile, Text.RegularExpressions.Regex.Replace(strText, "<" & strField & ">[^<]*<", "<" & strField & ">" & strValue & "<"))
     End Sub
 
+    Public Shared ReadOnly Property Frm As Frmプリント範囲.mFrmプリント範囲
+        Get
+            Return gFrmプリント範囲
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Key n (F7, F8) on the screen with base date 2026/12/16, the save dialog answered by strFile
+    ''' (Nothing cancels), then F1; hands on the message the key left.
+    ''' </summary>
+    Public Function RunSaveKey(ByVal intKey As Integer, ByVal strFile As String, Optional ByVal setup As Action = Nothing) As String
+        Dim strMsg As String = Nothing
+        OnScreen(Sub()
+                     Frm.txt日付From.Text = "2026/12/16"
+                     If setup IsNot Nothing Then setup()
+                     Key(intKey)
+                 End Sub).OnSaveDialog(strFile).OnScreen(
+            Sub()
+                strMsg = Message()
+                Key(1)
+            End Sub).Run()
+        Return strMsg
+    End Function
+
     Public Function [When](ByVal cond As Func(Of Boolean), ByVal act As Action) As Driver
         mSteps.Add(New KeyValuePair(Of Func(Of Boolean), Action)(cond, act))
         Return Me

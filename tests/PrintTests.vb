@@ -3,21 +3,6 @@ Imports PdfSharp.Pdf.IO
 Imports SK5019
 
 Public Class PrintTests
-    ''' <summary>F7 on the screen with the save dialog answered by strFile (Nothing cancels); hands on the message.</summary>
-    Private Shared Function RunF7(ByVal drv As Driver, ByVal strFile As String) As String
-        Dim strMsg As String = Nothing
-        drv.OnScreen(
-            Sub()
-                gFrmプリント範囲.txt日付From.Text = "2026/12/16"
-                Driver.Key(7)
-            End Sub).OnSaveDialog(strFile).OnScreen(
-            Sub()
-                strMsg = Driver.Message()
-                Driver.Key(1)
-            End Sub).Run()
-        Return strMsg
-    End Function
-
     <Fact>
     Public Sub F7_WritesEveryPageOfTheReportAsPdf()
         Db.Masters()
@@ -31,7 +16,7 @@ Public Class PrintTests
                 Driver.Key(5)
             End Sub).OnReport(Sub(p) intPages = p.Count)
         Dim strFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".pdf")
-        Assert.Equal("ＰＤＦ書出し中", RunF7(drv, strFile))
+        Assert.Equal("ＰＤＦ書出し中", drv.RunSaveKey(7, strFile))
         Assert.Equal(2, intPages)
         Assert.Equal(intPages, PdfReader.Open(strFile, PdfDocumentOpenMode.Import).PageCount)
     End Sub
@@ -43,7 +28,7 @@ Public Class PrintTests
         Directory.CreateDirectory(strFolder)
         Dim drv As New Driver()
         Driver.EditSettings("XmlPDF_PATH", strFolder)
-        Assert.Equal("ＰＤＦ書出しを中止しました。", RunF7(drv, Nothing))
+        Assert.Equal("ＰＤＦ書出しを中止しました。", drv.RunSaveKey(7, Nothing))
         Assert.Empty(Directory.GetFiles(strFolder))
     End Sub
 

@@ -1,12 +1,6 @@
 Imports SK5019
 
 Public Class ReportTests
-    Private Shared ReadOnly Property Frm As Frmプリント範囲.mFrmプリント範囲
-        Get
-            Return gFrmプリント範囲
-        End Get
-    End Property
-
     Private Shared ReadOnly Weeks() As String = {"TENPO", "DAYS_1", "KOSU_1", "URKEI_1", "DAYS_2", "KOSU_2", "URKEI_2",
                                                 "DAYS_3", "KOSU_3", "URKEI_3", "DAYS_4", "KOSU_4", "URKEI_4"}
 
@@ -14,9 +8,9 @@ Public Class ReportTests
     Private Shared Sub RunF5(ByVal setup As Action, ByVal check As Action(Of List(Of String())), Optional ByVal drv As Driver = Nothing)
         Call If(drv, New Driver()).OnScreen(
             Sub()
-                Frm.txt日付From.Text = "2026/12/16"
+                Driver.Frm.txt日付From.Text = "2026/12/16"
                 setup()
-                Frm.CntFP.Controls.OfType(Of Button)().First(Function(b) CInt(b.Tag) = 5).PerformClick()
+                Driver.Frm.CntFP.Controls.OfType(Of Button)().First(Function(b) CInt(b.Tag) = 5).PerformClick()
             End Sub).OnReport(check).OnScreen(Sub() Driver.Key(1)).Run()
     End Sub
 
@@ -47,7 +41,7 @@ Public Class ReportTests
     Public Sub F5_担当者別_ListsStaffWithinStore_WithStoreSubtotals_AndTheStaffRangeNarrows()
         Db.Sales()
         Dim main() As String = Nothing, pages As List(Of String()) = Nothing
-        RunF5(Sub() Frm.rbn1_2.Checked = True,
+        RunF5(Sub() Driver.Frm.rbn1_2.Checked = True,
               Sub(p)
                   main = Driver.Rows(gdtbMain, {"TANTO"}.Concat(Weeks).ToArray())
                   pages = p
@@ -63,9 +57,9 @@ Public Class ReportTests
         Assert.Contains("2.57", texts)         ' 本店 subtotal: 18 items / 7 store customers
 
         RunF5(Sub()
-                  Frm.rbn1_2.Checked = True
-                  Frm.txt担当者From.Text = "102"
-                  Frm.txt担当者To.Text = "201"
+                  Driver.Frm.rbn1_2.Checked = True
+                  Driver.Frm.txt担当者From.Text = "102"
+                  Driver.Frm.txt担当者To.Text = "201"
               End Sub,
               Sub(p) main = Driver.Rows(gdtbMain, "TENPO", "TANTO"))
         Assert.Equal({"1/102", "2/201", "99999/102", "99999/201"}, main)
@@ -77,7 +71,7 @@ Public Class ReportTests
         Db.Exec("INSERT INTO URTZM (KAISYA, TENPO, TANTO, S_DATE, KOSU, URKEI) VALUES (1, 1, 101, 20261214, 2, 1000)")
         Driver.EditDefinition(Function(s) s.Replace("<Xmlタイトル>Dummy,           ,0000,", "<Xmlタイトル>Dummy,           ,0001,"))
         Dim main() As String = Nothing, texts() As String = Nothing
-        RunF5(Sub() Frm.rbn1_2.Checked = True,
+        RunF5(Sub() Driver.Frm.rbn1_2.Checked = True,
               Sub(p)
                   main = Driver.Rows(gdtbMain, "TENPO", "TANTO", "DAYS_4", "URKEI_4")
                   texts = p.SelectMany(Function(x) x).ToArray()

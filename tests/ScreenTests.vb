@@ -1,24 +1,18 @@
 Imports SK5019
 
 Public Class ScreenTests
-    Private Shared ReadOnly Property Frm As Frmプリント範囲.mFrmプリント範囲
-        Get
-            Return gFrmプリント範囲
-        End Get
-    End Property
-
     <Fact>
     Public Sub DefaultDefinition_ShowsItsItems_AndTheStaffRangeFollows担当者別()
         Db.Masters()
         Dim seen As New List(Of Boolean)
         Call New Driver().OnScreen(
             Sub()
-                seen.AddRange({Frm.txt店舗From.Visible, Frm.txt店舗To.Visible, Frm.txt日付From.Visible, Frm.txt日付To.Visible,
-                               Frm.txt担当者From.Visible, Frm.txt担当者To.Visible, Frm.txt年月From.Visible,
-                               Frm.chk1_1.Checked, Frm.chk1_2.Checked, Frm.rbn1_1.Checked, Frm.txt担当者From.Enabled})
-                Frm.rbn1_2.Checked = True
-                seen.Add(Frm.txt担当者From.Enabled And Frm.txt担当者To.Enabled)
-                Assert.Equal(Format(Now, "yyyy/MM/dd"), Frm.txt日付From.Text)
+                seen.AddRange({Driver.Frm.txt店舗From.Visible, Driver.Frm.txt店舗To.Visible, Driver.Frm.txt日付From.Visible, Driver.Frm.txt日付To.Visible,
+                               Driver.Frm.txt担当者From.Visible, Driver.Frm.txt担当者To.Visible, Driver.Frm.txt年月From.Visible,
+                               Driver.Frm.chk1_1.Checked, Driver.Frm.chk1_2.Checked, Driver.Frm.rbn1_1.Checked, Driver.Frm.txt担当者From.Enabled})
+                Driver.Frm.rbn1_2.Checked = True
+                seen.Add(Driver.Frm.txt担当者From.Enabled And Driver.Frm.txt担当者To.Enabled)
+                Assert.Equal(Format(Now, "yyyy/MM/dd"), Driver.Frm.txt日付From.Text)
                 Driver.Key(1)
             End Sub).Run()
         Assert.Equal({True, True, True, False, True, True, False, True, True, True, False, True}, seen)
@@ -37,19 +31,19 @@ Public Class ScreenTests
         Call New Driver().OnScreen(
             Sub()
                 act(Sub()
-                        Frm.txt店舗From.Text = "5"
-                        Frm.txt店舗To.Text = "3"
+                        Driver.Frm.txt店舗From.Text = "5"
+                        Driver.Frm.txt店舗To.Text = "3"
                     End Sub)
-                act(Sub() Frm.txt店舗To.Text = "x")
+                act(Sub() Driver.Frm.txt店舗To.Text = "x")
                 act(Sub()
-                        Frm.txt店舗To.Text = "99999"
-                        Frm.txt日付From.Text = "2026/02/30"
+                        Driver.Frm.txt店舗To.Text = "99999"
+                        Driver.Frm.txt日付From.Text = "2026/02/30"
                     End Sub)
-                Frm.txt日付From.Text = "20261216"
-                Frm.chk1_1.Checked = False
-                Frm.chk1_2.Checked = False
-                act(Sub() Frm.txt日付From.Text = "2026/12/16")
-                Assert.False(Frm.mblnERR_On)
+                Driver.Frm.txt日付From.Text = "20261216"
+                Driver.Frm.chk1_1.Checked = False
+                Driver.Frm.chk1_2.Checked = False
+                act(Sub() Driver.Frm.txt日付From.Text = "2026/12/16")
+                Assert.False(Driver.Frm.mblnERR_On)
                 Driver.Key(1)
             End Sub).Run()
         Assert.Equal(Enumerable.Repeat("入力内容に誤りがあります。", 4), msgs)
@@ -64,8 +58,8 @@ Public Class ScreenTests
         Dim seen As New List(Of Object)
         drv.OnScreen(
             Sub()
-                seen.AddRange({Frm.txt店舗From.Text, Frm.txt店舗From.Enabled, Frm.txt店舗To.Visible,
-                               Frm.ActiveControl Is Frm.txt日付From, Frm.rbn2_1.Visible, Frm.rbn2_6.Checked})
+                seen.AddRange({Driver.Frm.txt店舗From.Text, Driver.Frm.txt店舗From.Enabled, Driver.Frm.txt店舗To.Visible,
+                               Driver.Frm.ActiveControl Is Driver.Frm.txt日付From, Driver.Frm.rbn2_1.Visible, Driver.Frm.rbn2_6.Checked})
                 Driver.Key(1)
             End Sub).Run()
         Assert.Equal(New Object() {"2", False, False, True, True, True}, seen)
