@@ -79,4 +79,22 @@ Public Class ReportTests
         Assert.Equal({"1/101/1/1000", "1/102/0/0", "2/201/0/0", "2/202/0/0", "99999/101/1/1000", "99999/102/0/0", "99999/201/0/0", "99999/202/0/0"}, main)
         Assert.Contains("高橋", texts)
     End Sub
+
+    <Fact>
+    Public Sub F5_担当者別_WithTheStoreSelection_PrefillsOnlyTheCheckedStoresStaff()
+        Db.Masters()
+        Db.Exec("INSERT INTO URTZM (KAISYA, TENPO, TANTO, S_DATE, KOSU, URKEI) VALUES (1, 1, 101, 20261214, 2, 1000)")
+        ' The store item becomes the selection list (flag 10); the date and staff items then are the
+        ' first and second ranges of the report's conditions.
+        Driver.EditDefinition(Function(s) s.Replace("<Xmlタイトル>Dummy,           ,0000,", "<Xmlタイトル>Dummy,           ,0001,").
+                                            Replace("店舗コード*:   ,0001,", "店舗コード*:   ,0010,").Replace("0266,0002,", "0266,0001,").Replace("0298,0003,", "0298,0002,"))
+        Dim main() As String = Nothing
+        RunF5(Sub()
+                  Assert.True(Driver.Frm.gFrm店舗選択.Visible)
+                  Driver.Frm.gFrm店舗選択.SetItemChecked(1, True)
+                  Driver.Frm.rbn1_2.Checked = True
+              End Sub,
+              Sub(p) main = Driver.Rows(gdtbMain, "TENPO", "TANTO", "URKEI_4"), New Driver(True))
+        Assert.Equal({"1/101/1000", "2/201/0", "2/202/0", "99999/101/1000", "99999/201/0", "99999/202/0"}, main)
+    End Sub
 End Class
