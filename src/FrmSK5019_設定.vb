@@ -15,14 +15,14 @@ Public Class FrmSK5019_設定
     Public Sub New()
         Text = gstrPGMID & " 設定"
         ClientSize = New Size(392, 116)
-        StartPosition = FormStartPosition.CenterParent
+        StartPosition = FormStartPosition.CenterScreen
         Controls.AddRange({New Label With {.Text = "プリンター", .Bounds = New Rectangle(16, 12, 200, 20)}, mcmbPrinter, mbtnOK, mbtnCancel})
         AcceptButton = mbtnOK
         CancelButton = mbtnCancel
         For Each strName As String In PrinterSettings.InstalledPrinters
             mcmbPrinter.Items.Add(strName)
         Next
-        mcmbPrinter.SelectedItem = gstrPrinterNm
+        mcmbPrinter.SelectedItem = If(gstrPrinterNm = "", New PrinterSettings().PrinterName, gstrPrinterNm)
     End Sub
 
     Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)

@@ -252,6 +252,11 @@ Namespace Frmプリント範囲
             If Not Fkey(intKey) Then Return
             mblnERR_On = Not Enumerable.Range(1, 15).All(AddressOf fnc項目チェック)
             RaiseEvent Frmプリント範囲_Out(intKey)
+            If Visible AndAlso ActiveControl IsNot Nothing Then      '   ダイアログの後もキーがこの画面に届くように
+                Dim ctl As Control = ActiveControl
+                ActiveControl = Nothing
+                ctl.Focus()
+            End If
         End Sub
     End Class
 

@@ -11,6 +11,13 @@ Public Class mFrmRptPrint
         ClientSize = New Size(1000, 720)
         StartPosition = FormStartPosition.CenterScreen
         Controls.Add(mViewer)
+        KeyPreview = True
+    End Sub
+
+    '   Esc で閉じて画面へ戻る
+    Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
+        If e.KeyCode = Keys.Escape Then Close()
+        MyBase.OnKeyDown(e)
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
