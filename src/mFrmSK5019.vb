@@ -5,8 +5,9 @@ Imports System.Text
 
 ''' <summary>
 ''' Hidden host form: the designer makes it 104×19, with no control box and no taskbar entry (it
-''' stays enabled, since Mono ignores Close on a disabled form). The user works in gFrmプリント範囲, which Shown opens modally; closing that dialog closes this
-''' form and ends the program.
+''' stays enabled: Main shows it modally, and Mono ignores Close on a disabled form). The user
+''' works in gFrmプリント範囲, which Shown opens modally; closing that dialog closes this form and
+''' ends the program.
 ''' </summary>
 Public Class mFrmSK5019
     '
