@@ -44,7 +44,6 @@ Namespace Frm集計明細
         Public gPara基本(20) As 基本項目
         Public gPara明細(12) As 明細項目
         Public gPara取得(C_販売数量金額) As 取得項目
-        Public gParaソート(5) As ソート項目
         Public gParaヒント(5) As ヒント項目
         Public gudtOutTable_1 As New DataTable
 
@@ -56,7 +55,7 @@ Namespace Frm集計明細
         End Sub
 
         Public Sub subPara_new()
-            ReDim gPara基本(20), gPara明細(12), gPara取得(C_販売数量金額), gParaソート(5), gParaヒント(5)
+            ReDim gPara基本(20), gPara明細(12), gPara取得(C_販売数量金額), gParaヒント(5)
             For i As Integer = 0 To 20
                 gPara基本(i).intGroup = C_グループ無し
             Next

@@ -106,7 +106,7 @@ Namespace DataDynamics.ActiveReports.Document
     Public Class Viewer
         Inherits Control
         Private mdoc As Document
-        Public PageIndex As Integer
+        Private PageIndex As Integer
 
         Public Sub New()
             DoubleBuffered = True
