@@ -61,12 +61,13 @@ Namespace Frm集計明細
             Next
         End Sub
 
-        '   表示されるたびに集計して閉じる
+        '   表示されるたびに集計して閉じる。Mono は別のモーダル画面がアクティブな間の Close を無視するため、
+        '   DialogResult で ShowDialog を終える
         Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
             MyBase.OnVisibleChanged(e)
             If Visible Then BeginInvoke(New MethodInvoker(Sub()
                                                                sub集計()
-                                                               Close()
+                                                               DialogResult = DialogResult.OK
                                                            End Sub))
         End Sub
 

@@ -91,7 +91,7 @@ Namespace clsCommDB
         End Function
 
         Public Sub pfcGetSysdate()
-            Dim objRow() As Object = clsMasterBase.fncFirstRow(mcnnMate, "SELECT TO_CHAR(NOW(), 'YYYYMMDD'), TO_CHAR(NOW(), 'HH24MISS')")
+            Dim objRow() As Object = clsMasterBase.fncFirstRow(mcnnMate, "SELECT TO_CHAR(SYSDATE, 'YYYYMMDD'), TO_CHAR(SYSDATE, 'HH24MISS') FROM DUAL")
             mintSYSDATE = CInt(objRow(0))
             mintSYSDATE_Time = CInt(objRow(1))
         End Sub

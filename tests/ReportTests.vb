@@ -97,4 +97,47 @@ Public Class ReportTests
               Sub(p) main = Driver.Rows(gdtbMain, "TENPO", "TANTO", "URKEI_4"), New Driver(True))
         Assert.Equal({"1/101/1000", "2/201/0", "2/202/0", "99999/101/1000", "99999/201/0", "99999/202/0"}, main)
     End Sub
+
+    ''' <summary>
+    ''' As subプリント実行処理 runs it for each week, from a screen that is shown modally and holds the
+    ''' focus (on plain Xvfb no window manager moves it): shown modally, with no timer or input waking
+    ''' its message loop, it must return with that week's rows.
+    ''' </summary>
+    <Fact>
+    Public Sub 集計明細_ShownModallyFromAFocusedModalScreen_ReturnsEachWeeksRows()
+        Db.Sales()
+        Dim objDB As New clsCommDB.mclsCommDB With {.mstrPATH = Driver.Folder & "shipped"}
+        objDB.pfc共通開始()
+        objDB.pfcDBOpen()
+        gintIni会社 = 1
+        Dim weeks As New List(Of String())
+        Dim thread As New Threading.Thread(
+            Sub()
+                Dim frmScreen As New Form
+                Dim frm As New Frm集計明細.mFrm集計明細 With {.gcnnMate = objDB.mcnnMate}
+                AddHandler frmScreen.Shown,
+                    Sub()
+                        Diagnostics.Process.Start("xdotool", "windowfocus --sync " & frmScreen.Handle.ToInt64()).WaitForExit()
+                        Application.DoEvents()
+                        For Each lngFrom As Long In {20261122, 20261213}
+                            frm.subPara_new()
+                            frm.gPara基本(3).intGroup = 0
+                            frm.gPara取得(51).blnGetFlag = True
+                            frm.gPara基本(1).blnWhereFlag = True
+                            frm.gPara基本(1).lngFrom = lngFrom
+                            frm.gPara基本(1).lngTo = lngFrom + 6
+                            frm.ShowDialog()
+                            weeks.Add(Driver.Rows(frm.gudtOutTable_1, "GTENPO", "URIALL_URKEI").OrderBy(Function(r) r).ToArray())
+                        Next
+                        frmScreen.Close()
+                    End Sub
+                frmScreen.ShowDialog()
+            End Sub) With {.IsBackground = True}
+        thread.SetApartmentState(Threading.ApartmentState.STA)
+        thread.Start()
+        Dim blnReturned As Boolean = thread.Join(30000)
+        objDB.mcnnMate.Close()
+        Assert.True(blnReturned, "ShowDialog of 集計明細 never returned")
+        Assert.Equal({({"1/19000"}), ({"1/7700", "2/2500"})}, weeks)
+    End Sub
 End Class
