@@ -34,12 +34,14 @@ Public Class mFrmRptPrint
         End Select
     End Sub
 
+    '   印字・PDF は出力済みで閉じる。Mono は別のモーダル画面がアクティブな間の Close を無視するため、
+    '   DialogResult で ShowDialog を終える
     Protected Overrides Sub OnShown(ByVal e As EventArgs)
         MyBase.OnShown(e)
         If gintPrintType = 1 Then
             mViewer.Focus()
         Else
-            Close()
+            DialogResult = DialogResult.OK
         End If
     End Sub
 End Class

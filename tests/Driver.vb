@@ -124,6 +124,12 @@ Friend Class Driver
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(gFrmプリント範囲, {New KeyEventArgs(k)})
     End Sub
 
+    ''' <summary>Gives the window the X focus, as a click does; with no window manager nothing moves it.</summary>
+    Public Shared Sub Focus(ByVal frm As Form)
+        Process.Start("xdotool", "windowfocus --sync " & frm.Handle.ToInt64()).WaitForExit()
+        Application.DoEvents()
+    End Sub
+
     Public Shared Function Message() As String
         Return gFrmプリント範囲.CntFP.Controls.OfType(Of Label)().First().Text
     End Function
@@ -167,9 +173,11 @@ Friend Class Driver
                     If ex Is Nothing Then ex = e
                 End Try
             End Sub)
+        thread.IsBackground = True
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start()
-        thread.Join()
+        ' A dialog that never closes leaves the thread in its modal loop: the run fails, not hangs.
+        If Not thread.Join(TimeSpan.FromSeconds(intSeconds + 30)) AndAlso ex Is Nothing Then ex = New TimeoutException("the program never ended")
         If ex IsNot Nothing Then Throw New Exception("the program's run failed", ex)
         Assert.Equal(mSteps.Count, intDone)
     End Sub

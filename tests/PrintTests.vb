@@ -32,7 +32,10 @@ Public Class PrintTests
         Assert.Empty(Directory.GetFiles(strFolder))
     End Sub
 
-    ''' <summary>The default printer is the CUPS-PDF queue that .ci/run sets up; it writes each job to ~/PDF.</summary>
+    ''' <summary>
+    ''' The default printer is the CUPS-PDF queue that .ci/run sets up; it writes each job to ~/PDF. The
+    ''' screen holds the focus, as after a click, and the print form must still close by itself.
+    ''' </summary>
     <Fact>
     Public Sub F6_PrintsToThePrinter_WithoutADialog()
         Db.Sales()
@@ -43,6 +46,7 @@ Public Class PrintTests
         Call New Driver().OnScreen(
             Sub()
                 gFrmプリント範囲.txt日付From.Text = "2026/12/16"
+                Driver.Focus(gFrmプリント範囲)
                 Driver.Key(6)
                 strMsg = Driver.Message()
                 Driver.Key(1)

@@ -117,8 +117,7 @@ Public Class ReportTests
                 Dim frm As New Frm集計明細.mFrm集計明細 With {.gcnnMate = objDB.mcnnMate}
                 AddHandler frmScreen.Shown,
                     Sub()
-                        Diagnostics.Process.Start("xdotool", "windowfocus --sync " & frmScreen.Handle.ToInt64()).WaitForExit()
-                        Application.DoEvents()
+                        Driver.Focus(frmScreen)
                         For Each lngFrom As Long In {20261122, 20261213}
                             frm.subPara_new()
                             frm.gPara基本(3).intGroup = 0
