@@ -102,6 +102,7 @@ Namespace Frmプリント範囲
 
         Private Const C_店舗 As Integer = 1
         Private Const C_日付 As Integer = 3
+        Private Const C_F担当 As Integer = 13
         Private ReadOnly mtxtFrom(15), mtxtTo(15) As NnsTextBox.NnsTextBox
         Private ReadOnly mblnUse(15) As Boolean
         Private ReadOnly mchk(,) As CheckBox
@@ -250,6 +251,7 @@ Namespace Frmプリント範囲
         '   キー n を、入力項目を確かめてから呼び出し元へ
         Private Sub subFkey_Out(ByVal intKey As Integer)
             If Not Fkey(intKey) Then Return
+            If intKey = C_F担当 Then sub担当者入力()
             mblnERR_On = Not Enumerable.Range(1, 15).All(AddressOf fnc項目チェック)
             RaiseEvent Frmプリント範囲_Out(intKey)
             If Visible AndAlso ActiveControl IsNot Nothing Then      '   ダイアログの後もキーがこの画面に届くように
@@ -257,6 +259,21 @@ Namespace Frmプリント範囲
                 ActiveControl = Nothing
                 ctl.Focus()
             End If
+        End Sub
+
+        '   Shift+F1：担当者コードの入力。数値でなければ (取消・空欄も) そのまま
+        Private Sub sub担当者入力()
+            Dim lngCd As Long
+            If Not Long.TryParse(InputBox("担当者コード", Text, CStr(glngIni担当者)), lngCd) Then Return
+            glngIni担当者 = lngCd
+            CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "#0")
+            CntHP.mcntHP_Disp()
+        End Sub
+
+        '   終了は入力項目の誤り (Validating の Cancel) に関わらず閉じる
+        Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+            e.Cancel = False
+            MyBase.OnFormClosing(e)
         End Sub
     End Class
 

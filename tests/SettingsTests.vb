@@ -15,6 +15,43 @@ Public Class SettingsTests
         Assert.Contains("<XmlCSV_WRITE_PATHLast>CSV</XmlCSV_WRITE_PATHLast>", strText)
     End Sub
 
+    <Fact>
+    Public Sub F1_Ends_WhileTheCursorSitsInAWrongEntry()
+        Db.Masters()
+        Call New Driver().OnScreen(
+            Sub()
+                Driver.Frm.txt日付From.Text = ""
+                Driver.Frm.txt日付From.Focus()
+                Driver.Key(1)
+            End Sub).Run(30)
+    End Sub
+
+    ''' <summary>
+    ''' Shift+F1 answered with "123", then "abc": the box's title and prefill, and the header's 担当者
+    ''' after each; F1 writes the code to the settings.
+    ''' </summary>
+    <Fact>
+    Public Sub ShiftF1_ANumberBecomesTheStaffCode_OtherTextChangesNothing()
+        Db.Masters()
+        Dim seen As New List(Of String)
+        Dim drv As New Driver()
+        For Each strAnswer As String In {"123", "abc"}
+            Dim strText As String = strAnswer
+            drv.OnScreen(Sub() Driver.Key(13)).When(
+                Function() Driver.VisibleForms().Any(Function(f) f.GetType() Is GetType(Form)),
+                Sub()
+                    Dim frm As Form = Driver.VisibleForms().First(Function(f) f.GetType() Is GetType(Form))
+                    Dim txt As TextBox = frm.Controls.OfType(Of TextBox)().First()
+                    seen.AddRange({frm.Text, txt.Text})
+                    txt.Text = strText
+                    CType(frm.AcceptButton, Button).PerformClick()
+                End Sub).OnScreen(Sub() seen.Add(gFrmプリント範囲.CntHP.Controls(8).Text))
+        Next
+        drv.OnScreen(Sub() Driver.Key(1)).Run()
+        Assert.Equal({"SK5019週別売上一覧表", "1", "123", "SK5019週別売上一覧表", "123", "123"}, seen)
+        Assert.Contains("<Xml担当者>00123</Xml担当者>", File.ReadAllText(Driver.SettingsFile, Shift_JIS))
+    End Sub
+
     ''' <summary>Shift+F5 opens 設定; the printer is chosen and OK or Cancel clicked; the header's printer is handed on.</summary>
     Private Shared Function Choose(ByVal drv As Driver, ByVal blnOK As Boolean) As String
         Dim strHeader As String = Nothing
