@@ -1610,12 +1610,6 @@ Public Class mFrmSK5019
             rowNew("TENPO") = gItemData.intTENPO
             rowNew("TANTO") = gItemData.lngTanto
         End If
-        If gintRbnFlag = 1 Then
-        ElseIf gintRbnFlag = 2 Then
-            If gItemData.lngTanto = 99999 Then
-                Stop
-            End If
-        End If
         ' A new row starts at 0 for all four weeks, and subMain_Update then adds this source row
         ' to its own week only.
         rowNew("DAYS_1") = 0
@@ -1697,6 +1691,7 @@ Public Class mFrmSK5019
             Case C_F設定     '//　Ｆ５
                 mFrmSK5019_設定 = New FrmSK5019_設定
                 mFrmSK5019_設定.ShowDialog()
+                mFrmSK5019_設定.Dispose()
                 mFrmSK5019_設定 = Nothing
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(1)
             Case 1          '//　Ｆ１
@@ -1715,6 +1710,7 @@ Public Class mFrmSK5019
                         ' for F7.
                         gintPrintType = 1
                         mFrmPrt.ShowDialog()
+                        mFrmPrt.Dispose()
                         mFrmPrt = Nothing
                     End If
                 End If
@@ -1735,6 +1731,7 @@ Public Class mFrmSK5019
                         gFrmプリント範囲.CntFP.Refresh()
                         gintPrintType = 2
                         mFrmPrt.ShowDialog()                       '  ﾌﾟﾚﾋﾞｭｰ
+                        mFrmPrt.Dispose()
                         mFrmPrt = Nothing
                         '
                         With gobjCommDB
@@ -1766,6 +1763,7 @@ Public Class mFrmSK5019
                         If intRet = 0 Then
                             gintPrintType = 3
                             mFrmPrt.ShowDialog()                       '  ﾌﾟﾚﾋﾞｭｰ
+                            mFrmPrt.Dispose()
                             mFrmPrt = Nothing
                         End If
                     Else
@@ -1932,6 +1930,7 @@ Public Class mFrmSK5019
             fncDATA_Get = gdtbKyaku_Sub.Rows.Count
         Catch ex As Exception
             gobjCommDB.psbログ出力ERR("," & gstrPGMID, mstrSQL)
+            If mRecord IsNot Nothing Then mRecord.Close()
             mintRowCo = 0
             fncDATA_Get = -1
             Exit Function
