@@ -489,7 +489,7 @@ Public Class RptSK5019_Out
         ' Store mode hides the store footer and the store heading labels, because every detail row
         ' is already a store and the 99999 row carries the total. Staff mode keeps the footer as
         ' the per-store subtotal.
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             GrpFTENPO.Visible = False
             '20070425
             '店舗フッダーから店舗コードの見出し非表示に変更 
@@ -497,7 +497,7 @@ Public Class RptSK5019_Out
             lblH_TENPO_CD.Visible = False
             lblH_TENPO_NM.Visible = False
 
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             GrpFTENPO.Visible = True
         End If
         ' The report footer is hidden in both modes, so its TOTAL boxes never print.
@@ -597,7 +597,7 @@ Public Class RptSK5019_Out
 
         ' TENPO_KEY is filled only in staff mode, and Detail_Format reads it only in that mode, to
         ' build the bookmark.
-        If gintRbnFlag = 2 Then
+        If gintRbnFlag = C_担当者別 Then
             Fields("TENPO_KEY").Value = Format(drMain.Item("TENPO"), "####0")
         End If
 
@@ -622,7 +622,7 @@ Public Class RptSK5019_Out
             txtTENPO_CD.Visible = True
         End If
 
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             '店舗のとき
             If CType(drMain.Item("TENPO"), Integer) = 99999 Then
                 Fields("CD").Value = ""
@@ -631,7 +631,7 @@ Public Class RptSK5019_Out
                 Fields("CD").Value = Format(drMain.Item("TENPO"), "####0")             'CODE
                 Fields("NM").Value = gFnc店舗名称取得(CType(drMain.Item("TENPO"), Integer))     'NAME 
             End If
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             '担当者のとき
             Fields("CD").Value = Format(drMain.Item("TANTO"), "####0")              'CODE
             Fields("NM").Value = gFnc担当者名称取得(CType(drMain.Item("TANTO"), Long))        'NAME
@@ -649,12 +649,12 @@ Public Class RptSK5019_Out
 
         ' The customer key is rebuilt the same way before each of the four periods. Only the
         ' KYAKU_n column read from the found row changes.
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             key2(0) = drMain.Item("TENPO")
             ' In store mode the second key part is 99999, which picks the store-level customer row
             ' rather than a staff row.
             key2(1) = 99999
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             key2(0) = drMain.Item("TENPO")
             key2(1) = drMain.Item("TANTO")
         End If
@@ -691,10 +691,10 @@ Public Class RptSK5019_Out
         End If
         Fields("DAYS_2").Value = Format(drMain.Item("DAYS_2"), "###,###,##0")
 
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             key2(0) = drMain.Item("TENPO")
             key2(1) = 99999
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             key2(0) = drMain.Item("TENPO")
             key2(1) = drMain.Item("TANTO")
         End If
@@ -723,10 +723,10 @@ Public Class RptSK5019_Out
 
         Fields("DAYS_3").Value = Format(drMain.Item("DAYS_3"), "###,###,##0")
 
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             key2(0) = drMain.Item("TENPO")
             key2(1) = 99999
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             key2(0) = drMain.Item("TENPO")
             key2(1) = drMain.Item("TANTO")
         End If
@@ -754,10 +754,10 @@ Public Class RptSK5019_Out
 
         Fields("DAYS_4").Value = Format(drMain.Item("DAYS_4"), "###,###,##0")
 
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             key2(0) = drMain.Item("TENPO")
             key2(1) = 99999
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             key2(0) = drMain.Item("TENPO")
             key2(1) = drMain.Item("TANTO")
         End If
@@ -794,9 +794,9 @@ Public Class RptSK5019_Out
     Private Sub Detail_Format(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Detail.Format
         'レコードの色をスライド
         Dim strName_J As Color
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             Me.Detail.AddBookmark("(店舗：" & txtCD.Text & ")" & txtNM.Text)
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             ' A backslash in the bookmark text separates levels, so each staff entry is nested
             ' under its store. Store mode gives a flat list of stores.
             Me.Detail.AddBookmark("(店舗：" & txtTENPO_KEY.Text & ")" & lblH_TENPO_NM.Text & "\" & "(担当者：" & txtCD.Text & ")" & txtNM.Text)
@@ -827,10 +827,10 @@ Public Class RptSK5019_Out
             ' the slashes and pads a shorter value with leading zeros.
             lblH4.Text = Format(gobj日付管理.mintStart週日付, "0000/00/00") & "-" & Format(gobj日付管理.mintEnd週日付, "0000/00/00")
             ' A gintRbnFlag other than 1 or 2 leaves these two captions at their layout text.
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 lblH5.Text = "店舗ｺｰﾄﾞ"
                 lblH6.Text = "店舗名称"
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 lblH5.Text = "担当者ｺｰﾄﾞ"
                 lblH6.Text = "担当名称"
             End If
@@ -1142,9 +1142,9 @@ Public Class RptSK5019_Out
                     If .mintFlag = 1 Then
                         Me.lbl11.Visible = True
                         '20071127
-                        If gintRbnFlag = 1 Then
+                        If gintRbnFlag = C_店別 Then
                             Me.lbl11.Text = .mstrGbxNm & Space(2) & .mstrchkNm1
-                        ElseIf gintRbnFlag = 2 Then
+                        ElseIf gintRbnFlag = C_担当者別 Then
                             Me.lbl11.Text = .mstrGbxNm & Space(2) & .mstrchkNm2
                         End If
                     End If

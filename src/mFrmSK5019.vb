@@ -1099,11 +1099,11 @@ Public Class mFrmSK5019
     '******************************************************************************
     Private Function fncCSV_Write_Title() As Boolean
         Dim strData As String = ""
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             ' The leading columns depend on the mode and must match fncCSV_Write_Item. There are
             ' two in 店別 (store, name) and four in 担当者別 (store, name, staff, name).
             strData = "店舗,店舗名称,"
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             strData = "店舗,店舗名称,担当者,担当者名称,"
         End If
         '   ３週前
@@ -1173,12 +1173,12 @@ Public Class mFrmSK5019
             ' Total rows (TENPO 99999) print a blank code and a label in place of store code and
             ' name, keeping the column count equal to the title row. In 担当者別 the 99999 row is a
             ' per-staff total across stores, so the staff code and name still follow.
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 If CInt(dRow("TENPO")) = 99999 Then
                     strData = strData & ","
                     strData = strData & "合計,"
                 End If
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 If CInt(dRow("TENPO")) = 99999 Then
                     strData = strData & ","
                     strData = strData & "店舗合計,"
@@ -1198,10 +1198,10 @@ Public Class mFrmSK5019
             ' Customer counts are keyed (store, 99999) in 店別 and (store, staff) in 担当者別. The 店別
             ' total row therefore looks up (99999, 99999), the single grand-total row of the
             ' customer query.
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 objKey(0) = dRow("TENPO")
                 objKey(1) = 99999
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 objKey(0) = dRow("TENPO")
                 objKey(1) = dRow("TANTO")
             End If
@@ -1230,10 +1230,10 @@ Public Class mFrmSK5019
             '------------------------------------------------------------
             '   ２週前
             strData = strData & dRow("DAYS_2").ToString & ","
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 objKey(0) = dRow("TENPO")
                 objKey(1) = 99999
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 objKey(0) = dRow("TENPO")
                 objKey(1) = dRow("TANTO")
             End If
@@ -1257,10 +1257,10 @@ Public Class mFrmSK5019
             '------------------------------------------------------------
             '   前週
             strData = strData & dRow("DAYS_3").ToString & ","
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 objKey(0) = dRow("TENPO")
                 objKey(1) = 99999
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 objKey(0) = dRow("TENPO")
                 objKey(1) = dRow("TANTO")
             End If
@@ -1284,10 +1284,10 @@ Public Class mFrmSK5019
             '------------------------------------------------------------
             '   当週
             strData = strData & dRow("DAYS_4").ToString & ","
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 objKey(0) = dRow("TENPO")
                 objKey(1) = 99999
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 objKey(0) = dRow("TENPO")
                 objKey(1) = dRow("TANTO")
             End If
@@ -1332,14 +1332,14 @@ Public Class mFrmSK5019
         ' (店別) and two (担当者別) from one run to the next.
         gdtbMain.Reset()
         gdtbMain.Clear()
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             Dim colKey1(0) As DataColumn
             colKey1(0) = gdtbMain.Columns.Add("TENPO", GetType(Integer))
             gdtbMain.Columns("TENPO").DefaultValue = 0
             ' The primary key allows one row per store (店別) or per store and staff (担当者別). Callers
             ' look up with Find before adding, because a duplicate key throws.
             gdtbMain.PrimaryKey = colKey1
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             Dim colKey2(1) As DataColumn
             colKey2(0) = gdtbMain.Columns.Add("TENPO", GetType(Integer))
             colKey2(1) = gdtbMain.Columns.Add("TANTO", GetType(Long))
@@ -1437,9 +1437,9 @@ Public Class mFrmSK5019
         gItemData.intTENPO = CInt(dROW("TENPO"))
         ' In 店別 the staff key is forced to 99999 whatever the query returned, so every count for a
         ' store lands on one row.
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             gItemData.lngTanto = 99999
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             gItemData.lngTanto = CInt(dROW("TANTO"))
         End If
         gItemData.decKyaku_1 = CDec(dROW("KYAKU_1"))
@@ -1523,15 +1523,15 @@ Public Class mFrmSK5019
         ' The key array must have as many values as gdtbMain's key: one in 店別, two in 担当者別. Find
         ' throws on a mismatch.
         Dim objKey(0) As Object
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             ReDim objKey(0)
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             ReDim objKey(1)
         End If
         Dim objWork(0) As Object
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             gItemData.intTENPO = CInt(dROW("GTENPO"))
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             gItemData.intTENPO = CInt(dROW("GTENPO"))
             gItemData.lngTanto = CInt(dROW("GTANTO"))
         End If
@@ -1564,9 +1564,9 @@ Public Class mFrmSK5019
         Dim rowFind As DataRow
         '   個別店舗
         If gblnItemTenpo Then
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 objKey(0) = gItemData.intTENPO
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 objKey(0) = gItemData.intTENPO
                 objKey(1) = gItemData.lngTanto
             End If
@@ -1585,9 +1585,9 @@ Public Class mFrmSK5019
             ' counts store-days. For example, stores with 6 and 5 dates give 11, and the total's
             ' average is per store-day.
             gItemData.intTENPO = 99999
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 objKey(0) = gItemData.intTENPO
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 objKey(0) = gItemData.intTENPO
                 ' In 担当者別 the total key is (99999, staff), giving one total per staff member
                 ' across stores.
@@ -1604,9 +1604,9 @@ Public Class mFrmSK5019
 
     Private Sub subMain_Insert(ByVal intType As Integer)
         Dim rowNew As DataRow = gdtbMain.NewRow()
-        If gintRbnFlag = 1 Then
+        If gintRbnFlag = C_店別 Then
             rowNew("TENPO") = gItemData.intTENPO
-        ElseIf gintRbnFlag = 2 Then
+        ElseIf gintRbnFlag = C_担当者別 Then
             rowNew("TENPO") = gItemData.intTENPO
             rowNew("TANTO") = gItemData.lngTanto
         End If
@@ -1674,9 +1674,9 @@ Public Class mFrmSK5019
         If gFrmプリント範囲.rbn1_1.Checked Then         '   店別
             ' gintRbnFlag is fixed here for the whole run. Table layout, SQL, sort keys and CSV
             ' columns all branch on it, so it must be set before subMainDataTable_Set.
-            gintRbnFlag = 1     '   1：店別
+            gintRbnFlag = C_店別     '   1：店別
         ElseIf gFrmプリント範囲.rbn1_2.Checked Then     '   担当者別
-            gintRbnFlag = 2     '   2：担当者別
+            gintRbnFlag = C_担当者別     '   2：担当者別
         End If
         '売上集計用メインテーブルの定義
         subMainDataTable_Set()
@@ -1890,7 +1890,7 @@ Public Class mFrmSK5019
         End If
 
         '----------------------------------------------------------------------------
-        If gintRbnFlag = 2 Then     '   2：担当者別
+        If gintRbnFlag = C_担当者別 Then     '   2：担当者別
             If gudt項目Data(C_担当者).mintFlag = 1 Then
                 ' Same rule for staff, only in 担当者別: 0 to 9999999999999 or above means all staff.
                 If CLng(gFrmプリント範囲.txt担当者From.Text) = 0 And
@@ -1953,7 +1953,7 @@ Public Class mFrmSK5019
         ' sum. The other columns are 0, so one table schema serves all four weeks.
         Select Case int期間
             Case 1      ' ３週前 
-                If gintRbnFlag = 1 Then     '   1：店別
+                If gintRbnFlag = C_店別 Then     '   1：店別
                     '
                     '   店舗別の値
                     '
@@ -2003,7 +2003,7 @@ Public Class mFrmSK5019
                     mstrSQL = mstrSQL & "   AND A.DELDATE  = 0 "
                     mstrSQL = mstrSQL & "   AND A.DKUBN    = 0 "      '   データーを問わない
                     Call subWhere＿共通()   ' 条件指定
-                ElseIf gintRbnFlag = 2 Then '   2：担当者別
+                ElseIf gintRbnFlag = C_担当者別 Then '   2：担当者別
                     '
                     '   担当者別の値
                     '
@@ -2050,7 +2050,7 @@ Public Class mFrmSK5019
                 End If
             Case 2      ' ２週前 
 
-                If gintRbnFlag = 1 Then     '   1：店別
+                If gintRbnFlag = C_店別 Then     '   1：店別
 
                     mstrSQL = mstrSQL + " SELECT  "
                     '
@@ -2089,7 +2089,7 @@ Public Class mFrmSK5019
                     mstrSQL = mstrSQL & "   AND A.DELDATE  = 0 "
                     mstrSQL = mstrSQL & "   AND A.DKUBN    = 0 "      '   データーを問わない
                     Call subWhere＿共通()   ' 条件指定
-                ElseIf gintRbnFlag = 2 Then '   2：担当者別
+                ElseIf gintRbnFlag = C_担当者別 Then '   2：担当者別
                     '
                     '   担当者別の値
                     '
@@ -2135,7 +2135,7 @@ Public Class mFrmSK5019
 
             Case 3      ' 前週
 
-                If gintRbnFlag = 1 Then     '   1：店別
+                If gintRbnFlag = C_店別 Then     '   1：店別
 
                     mstrSQL = mstrSQL + " SELECT  "
                     '
@@ -2176,7 +2176,7 @@ Public Class mFrmSK5019
                     mstrSQL = mstrSQL & "   AND A.DELDATE  = 0 "
                     mstrSQL = mstrSQL & "   AND A.DKUBN    = 0 "      '   データーを問わない
                     Call subWhere＿共通()   ' 条件指定
-                ElseIf gintRbnFlag = 2 Then '   2：担当者別
+                ElseIf gintRbnFlag = C_担当者別 Then '   2：担当者別
                     '
                     '   担当者別の値
                     '
@@ -2223,7 +2223,7 @@ Public Class mFrmSK5019
 
             Case 4      ' 当週
 
-                If gintRbnFlag = 1 Then     '   1：店別
+                If gintRbnFlag = C_店別 Then     '   1：店別
 
                     mstrSQL = mstrSQL + " SELECT  "
                     '
@@ -2263,7 +2263,7 @@ Public Class mFrmSK5019
                     mstrSQL = mstrSQL & "   AND A.DELDATE  = 0 "
                     mstrSQL = mstrSQL & "   AND A.DKUBN    = 0 "      '   データーを問わない
                     Call subWhere＿共通()   ' 条件指定
-                ElseIf gintRbnFlag = 2 Then '   2：担当者別
+                ElseIf gintRbnFlag = C_担当者別 Then '   2：担当者別
                     '
                     '   担当者別の値
                     '
@@ -2333,7 +2333,7 @@ Public Class mFrmSK5019
         End If
 
         '   担当者コード
-        If gintRbnFlag = 2 Then
+        If gintRbnFlag = C_担当者別 Then
             If (glngSearchFromTanto = 0 And glngSearchToTanto = 0) Or
                (glngSearchFromTanto = 99999 And glngSearchToTanto = 99999) Then
             ElseIf glngSearchFromTanto = glngSearchToTanto Then
@@ -2373,14 +2373,14 @@ Public Class mFrmSK5019
             .gintTanaDate = 0               '   棚卸日付
             .WindowState = FormWindowState.Normal
             '
-            If gintRbnFlag = 1 Then     '   1：店別
+            If gintRbnFlag = C_店別 Then     '   1：店別
                 '   グループ項目
                 .gPara基本(3).intGroup = 0       '   基本　項目　３.プリント店舗
                 ' The group order decides the rows of gudtOutTable_1: store then date in 店別, and
                 ' store, staff, date in 担当者別. The day count in subRowData_Syori relies on date
                 ' being the last level.
                 .gPara基本(1).intGroup = 1       '   基本　項目　１.    年月日
-            ElseIf gintRbnFlag = 2 Then '   2：担当者別
+            ElseIf gintRbnFlag = C_担当者別 Then '   2：担当者別
                 '   グループ項目
                 .gPara基本(3).intGroup = 0       '   基本　項目　３.プリント店舗
                 .gPara基本(C_担当者).intGroup = 1
@@ -2628,10 +2628,10 @@ Public Class mFrmSK5019
             '-----------------------------------------------------------
 
             strSortKey_Normal = ""
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 ' Total rows carry store 99999, so they sort after every store code.
                 strSortKey_Normal = "TENPO , DATE"
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 strSortKey_Normal = "TENPO , TANTO , DATE"
             End If
 
@@ -2675,8 +2675,8 @@ Public Class mFrmSK5019
             glngSearchToS_date = 0
 
 
-            If gintRbnFlag = 1 Then
-            ElseIf gintRbnFlag = 2 Then
+            If gintRbnFlag = C_店別 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
 
                 ' The prefill runs only when item 0 has flag 1. With the default definition (flag
                 ' 0000) gdtbMain starts empty and rows appear only where sales exist.
@@ -2782,9 +2782,9 @@ Public Class mFrmSK5019
             '   キー項目順にソートし出力テーブルの取得
 
             strSortKey_Sub1 = ""
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 strSortKey_Sub1 = "GTENPO , GDATE"
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 strSortKey_Sub1 = "GTENPO , GTANTO , GDATE"
             End If
 
@@ -2832,9 +2832,9 @@ Public Class mFrmSK5019
             '   キー項目順にソートし出力テーブルの取得
 
             strSortKey_Sub2 = ""
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 strSortKey_Sub2 = "GTENPO , GDATE"
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 strSortKey_Sub2 = "GTENPO , GTANTO , GDATE"
             End If
 
@@ -2879,9 +2879,9 @@ Public Class mFrmSK5019
             '   キー項目順にソートし出力テーブルの取得
 
             strSortKey_Sub3 = ""
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 strSortKey_Sub3 = "GTENPO , GDATE"
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 strSortKey_Sub3 = "GTENPO , GTANTO , GDATE"
             End If
 
@@ -2928,9 +2928,9 @@ Public Class mFrmSK5019
             '   キー項目順にソートし出力テーブルの取得
 
             strSortKey_Sub4 = ""
-            If gintRbnFlag = 1 Then
+            If gintRbnFlag = C_店別 Then
                 strSortKey_Sub4 = "GTENPO , GDATE"
-            ElseIf gintRbnFlag = 2 Then
+            ElseIf gintRbnFlag = C_担当者別 Then
                 strSortKey_Sub4 = "GTENPO , GTANTO , GDATE"
             End If
 
