@@ -1408,25 +1408,25 @@ Public Class mFrmSK5019
         ' Type 1 to 4 is the week (three weeks back, two weeks back, last week, current week). It
         ' selects which KYAKU column receives the counts; any other value adds nothing.
         Select Case [Type]
-            Case 1
+            Case C_3週間前
                 intRowCnt = gdtbKyaku_Sub.Rows.Count
                 For intI = 0 To intRowCnt - 1
-                    subRowData_Syori_Kyaku(1, gdtbKyaku_Sub.Rows(intI))
+                    subRowData_Syori_Kyaku(C_3週間前, gdtbKyaku_Sub.Rows(intI))
                 Next
-            Case 2
+            Case C_2週間前
                 intRowCnt = gdtbKyaku_Sub.Rows.Count
                 For intI = 0 To intRowCnt - 1
-                    subRowData_Syori_Kyaku(2, gdtbKyaku_Sub.Rows(intI))
+                    subRowData_Syori_Kyaku(C_2週間前, gdtbKyaku_Sub.Rows(intI))
                 Next
-            Case 3
+            Case C_1週間前
                 intRowCnt = gdtbKyaku_Sub.Rows.Count
                 For intI = 0 To intRowCnt - 1
-                    subRowData_Syori_Kyaku(3, gdtbKyaku_Sub.Rows(intI))
+                    subRowData_Syori_Kyaku(C_1週間前, gdtbKyaku_Sub.Rows(intI))
                 Next
-            Case 4
+            Case C_基準週
                 intRowCnt = gdtbKyaku_Sub.Rows.Count
                 For intI = 0 To intRowCnt - 1
-                    subRowData_Syori_Kyaku(4, gdtbKyaku_Sub.Rows(intI))
+                    subRowData_Syori_Kyaku(C_基準週, gdtbKyaku_Sub.Rows(intI))
                 Next
         End Select
     End Sub
@@ -1474,15 +1474,15 @@ Public Class mFrmSK5019
 
     Private Sub subKyaku_Update(ByVal intType As Integer, ByVal rowFind As DataRow)
         Select Case intType
-            Case 1
+            Case C_3週間前
                 ' Each call adds only to its week's column, so the four weekly queries fill the
                 ' same row per key in turn.
                 rowFind("KYAKU_1") = CDec(rowFind("KYAKU_1")) + gItemData.decKyaku_1
-            Case 2
+            Case C_2週間前
                 rowFind("KYAKU_2") = CDec(rowFind("KYAKU_2")) + gItemData.decKyaku_2
-            Case 3
+            Case C_1週間前
                 rowFind("KYAKU_3") = CDec(rowFind("KYAKU_3")) + gItemData.decKyaku_3
-            Case 4
+            Case C_基準週
                 rowFind("KYAKU_4") = CDec(rowFind("KYAKU_4")) + gItemData.decKyaku_4
         End Select
     End Sub
@@ -1495,25 +1495,25 @@ Public Class mFrmSK5019
         Dim intRowCnt As Integer
         With gFrm集計明細
             Select Case [Type]
-                Case 1
+                Case C_3週間前
                     intRowCnt = .gudtOutTable_1.Rows.Count
                     For intI = 0 To intRowCnt - 1
-                        subRowData_Syori(1, .gudtOutTable_1.Rows(intI))
+                        subRowData_Syori(C_3週間前, .gudtOutTable_1.Rows(intI))
                     Next
-                Case 2
+                Case C_2週間前
                     intRowCnt = .gudtOutTable_1.Rows.Count
                     For intI = 0 To intRowCnt - 1
-                        subRowData_Syori(2, .gudtOutTable_1.Rows(intI))
+                        subRowData_Syori(C_2週間前, .gudtOutTable_1.Rows(intI))
                     Next
-                Case 3
+                Case C_1週間前
                     intRowCnt = .gudtOutTable_1.Rows.Count
                     For intI = 0 To intRowCnt - 1
-                        subRowData_Syori(3, .gudtOutTable_1.Rows(intI))
+                        subRowData_Syori(C_1週間前, .gudtOutTable_1.Rows(intI))
                     Next
-                Case 4
+                Case C_基準週
                     intRowCnt = .gudtOutTable_1.Rows.Count
                     For intI = 0 To intRowCnt - 1
-                        subRowData_Syori(4, .gudtOutTable_1.Rows(intI))
+                        subRowData_Syori(C_基準週, .gudtOutTable_1.Rows(intI))
                     Next
             End Select
         End With
@@ -1549,13 +1549,13 @@ Public Class mFrmSK5019
         End If
         If mintTenpo = gItemData.intTENPO Then
             Select Case intTYpe
-                Case 1
+                Case C_3週間前
                     mintCnt_1 = 1
-                Case 2
+                Case C_2週間前
                     mintCnt_2 = 1
-                Case 3
+                Case C_1週間前
                     mintCnt_3 = 1
-                Case 4
+                Case C_基準週
                     mintCnt_4 = 1
             End Select
         Else
@@ -1630,21 +1630,21 @@ Public Class mFrmSK5019
 
     Private Sub subMain_Update(ByVal intType As Integer, ByVal rowFind As DataRow)
         Select Case intType
-            Case 1
+            Case C_3週間前
                 ' DAYS grows by mintCnt, while items and sales grow by the row's URIALL_KOSU and
                 ' URIALL_URKEI.
                 rowFind("DAYS_1") = CDec(rowFind("DAYS_1")) + mintCnt_1
                 rowFind("KOSU_1") = CDec(rowFind("KOSU_1")) + gItemData.decKosu
                 rowFind("URKEI_1") = CDec(rowFind("URKEI_1")) + gItemData.decUrkei
-            Case 2
+            Case C_2週間前
                 rowFind("DAYS_2") = CDec(rowFind("DAYS_2")) + mintCnt_2
                 rowFind("KOSU_2") = CDec(rowFind("KOSU_2")) + gItemData.decKosu
                 rowFind("URKEI_2") = CDec(rowFind("URKEI_2")) + gItemData.decUrkei
-            Case 3
+            Case C_1週間前
                 rowFind("DAYS_3") = CDec(rowFind("DAYS_3")) + mintCnt_3
                 rowFind("KOSU_3") = CDec(rowFind("KOSU_3")) + gItemData.decKosu
                 rowFind("URKEI_3") = CDec(rowFind("URKEI_3")) + gItemData.decUrkei
-            Case 4
+            Case C_基準週
                 rowFind("DAYS_4") = CDec(rowFind("DAYS_4")) + mintCnt_4
                 rowFind("KOSU_4") = CDec(rowFind("KOSU_4")) + gItemData.decKosu
                 rowFind("URKEI_4") = CDec(rowFind("URKEI_4")) + gItemData.decUrkei
@@ -1952,7 +1952,7 @@ Public Class mFrmSK5019
         ' Each week's query has the same shape and differs only in which KYAKU column carries the
         ' sum. The other columns are 0, so one table schema serves all four weeks.
         Select Case int期間
-            Case 1      ' ３週前 
+            Case C_3週間前      ' ３週前 
                 If gintRbnFlag = C_店別 Then     '   1：店別
                     '
                     '   店舗別の値
@@ -2048,7 +2048,7 @@ Public Class mFrmSK5019
                     Call subWhere＿共通()   ' 条件指定
                     mstrSQL = mstrSQL & " GROUP BY A.TENPO"
                 End If
-            Case 2      ' ２週前 
+            Case C_2週間前      ' ２週前 
 
                 If gintRbnFlag = C_店別 Then     '   1：店別
 
@@ -2133,7 +2133,7 @@ Public Class mFrmSK5019
                     mstrSQL = mstrSQL & " GROUP BY A.TENPO"
                 End If
 
-            Case 3      ' 前週
+            Case C_1週間前      ' 前週
 
                 If gintRbnFlag = C_店別 Then     '   1：店別
 
@@ -2221,7 +2221,7 @@ Public Class mFrmSK5019
                     mstrSQL = mstrSQL & " GROUP BY A.TENPO"
                 End If
 
-            Case 4      ' 当週
+            Case C_基準週      ' 当週
 
                 If gintRbnFlag = C_店別 Then     '   1：店別
 
@@ -2802,7 +2802,7 @@ Public Class mFrmSK5019
             ' Cleared before each week so that week's first row seeds mintTenpo.
             mintInitFlag = 0
             '
-            Call subdtbData_To_dtbMain_Syori(1)
+            Call subdtbData_To_dtbMain_Syori(C_3週間前)
 
             '-------------------------------------------------------------
             .CntFP.mcntFPintPbar(1) = 3
@@ -2810,7 +2810,7 @@ Public Class mFrmSK5019
             '-------------------------------------------------------------------------------------------
             '   客数取得
 
-            Call sub客数取得_Main(1)
+            Call sub客数取得_Main(C_3週間前)
 
             '-------------------------------------------------------------------------------------------
             '------------------------------------------------------------
@@ -2849,7 +2849,7 @@ Public Class mFrmSK5019
 
             mintInitFlag = 0
             '
-            Call subdtbData_To_dtbMain_Syori(2)
+            Call subdtbData_To_dtbMain_Syori(C_2週間前)
 
             '-------------------------------------------------------------------------------------------
             .CntFP.mcntFPintPbar(1) = 5
@@ -2857,7 +2857,7 @@ Public Class mFrmSK5019
 
             '------------------------------------------------------------
             '   客数取得
-            Call sub客数取得_Main(2)
+            Call sub客数取得_Main(C_2週間前)
 
             '-------------------------------------------------------------------------------------------
             '------------------------------------------------------------
@@ -2896,7 +2896,7 @@ Public Class mFrmSK5019
 
             mintInitFlag = 0
             '
-            Call subdtbData_To_dtbMain_Syori(3)
+            Call subdtbData_To_dtbMain_Syori(C_1週間前)
 
             '-------------------------------------------------------------------------------------------
             '   客数取得
@@ -2904,7 +2904,7 @@ Public Class mFrmSK5019
             .CntFP.mcntFPintPbar(1) = 7
             .CntFP.cntsubFP_Disp(6)
 
-            Call sub客数取得_Main(3)
+            Call sub客数取得_Main(C_1週間前)
 
             '-------------------------------------------------------------------------------------------
             '------------------------------------------------------------
@@ -2945,7 +2945,7 @@ Public Class mFrmSK5019
 
             mintInitFlag = 0
             '
-            Call subdtbData_To_dtbMain_Syori(4)
+            Call subdtbData_To_dtbMain_Syori(C_基準週)
 
             '-------------------------------------------------------------------------------------------
             '   客数取得
@@ -2953,7 +2953,7 @@ Public Class mFrmSK5019
             .CntFP.mcntFPintPbar(1) = 9
             .CntFP.cntsubFP_Disp(6)
 
-            Call sub客数取得_Main(4)
+            Call sub客数取得_Main(C_基準週)
 
             '-------------------------------------------------------------------------------------------
 
