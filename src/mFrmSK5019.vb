@@ -303,43 +303,43 @@ Public Class mFrmSK5019
         With gFrmプリント範囲.CntFP
             .mcntFP_Init()
             .mcntFPintF_FUNC(0) = True                                          'ファンクション機能設定
-            .mcntFPintF_FUNC(1) = True
+            .mcntFPintF_FUNC(C_F終了) = True
 
             '   画面名の記載
-            .mcntFPstrL_NAME(1) = "F1"
-            .mcntFPstrB_NAME(1) = "終了"
-            .mcntFPcolBColor(1) = Color.LightCoral
-            .mcntFPcolFColor(1) = Color.Black
+            .mcntFPstrL_NAME(C_F終了) = "F1"
+            .mcntFPstrB_NAME(C_F終了) = "終了"
+            .mcntFPcolBColor(C_F終了) = Color.LightCoral
+            .mcntFPcolFColor(C_F終了) = Color.Black
             '
-            .mcntFPintF_FUNC(3) = False                                         ' ファンクション機能設定
-            .mcntFPstrL_NAME(3) = "F3"
-            .mcntFPstrB_NAME(3) = "中止"
-            .mcntFPcolBColor(3) = Color.LightPink
-            .mcntFPcolFColor(3) = Color.Red
+            .mcntFPintF_FUNC(C_F中止) = False                                         ' ファンクション機能設定
+            .mcntFPstrL_NAME(C_F中止) = "F3"
+            .mcntFPstrB_NAME(C_F中止) = "中止"
+            .mcntFPcolBColor(C_F中止) = Color.LightPink
+            .mcntFPcolFColor(C_F中止) = Color.Red
             '
-            .mcntFPintF_FUNC(5) = True                                          ' ファンクション機能設定
-            .mcntFPstrL_NAME(5) = "F5"
-            .mcntFPstrB_NAME(5) = "表示"
-            .mcntFPcolBColor(5) = gcolB表示
-            .mcntFPcolFColor(5) = gcolF表示
+            .mcntFPintF_FUNC(C_F印刷) = True                                          ' ファンクション機能設定
+            .mcntFPstrL_NAME(C_F印刷) = "F5"
+            .mcntFPstrB_NAME(C_F印刷) = "表示"
+            .mcntFPcolBColor(C_F印刷) = gcolB表示
+            .mcntFPcolFColor(C_F印刷) = gcolF表示
             '
-            .mcntFPintF_FUNC(6) = True                                          ' ファンクション機能設定
-            .mcntFPstrL_NAME(6) = "F6"
-            .mcntFPstrB_NAME(6) = "即印字"
-            .mcntFPcolBColor(6) = gcolB即印字
-            .mcntFPcolFColor(6) = gcolF即印字
+            .mcntFPintF_FUNC(C_F即印刷) = True                                          ' ファンクション機能設定
+            .mcntFPstrL_NAME(C_F即印刷) = "F6"
+            .mcntFPstrB_NAME(C_F即印刷) = "即印字"
+            .mcntFPcolBColor(C_F即印刷) = gcolB即印字
+            .mcntFPcolFColor(C_F即印刷) = gcolF即印字
             '
-            .mcntFPintF_FUNC(7) = True                                          ' ファンクション機能設定
-            .mcntFPstrL_NAME(7) = "F7"
-            .mcntFPstrB_NAME(7) = "ＰＤＦ"
-            .mcntFPcolBColor(7) = gcolBＰＤＦ
-            .mcntFPcolFColor(7) = gcolFＰＤＦ
+            .mcntFPintF_FUNC(C_FＰＤＦ) = True                                          ' ファンクション機能設定
+            .mcntFPstrL_NAME(C_FＰＤＦ) = "F7"
+            .mcntFPstrB_NAME(C_FＰＤＦ) = "ＰＤＦ"
+            .mcntFPcolBColor(C_FＰＤＦ) = gcolBＰＤＦ
+            .mcntFPcolFColor(C_FＰＤＦ) = gcolFＰＤＦ
             '
-            .mcntFPintF_FUNC(8) = True                                          ' ファンクション機能設定
-            .mcntFPstrL_NAME(8) = "F8"
-            .mcntFPstrB_NAME(8) = "ＣＳＶ"
-            .mcntFPcolBColor(8) = gcolBＣＳＶ
-            .mcntFPcolFColor(8) = gcolFＣＳＶ
+            .mcntFPintF_FUNC(C_FＣＳＶ) = True                                          ' ファンクション機能設定
+            .mcntFPstrL_NAME(C_FＣＳＶ) = "F8"
+            .mcntFPstrB_NAME(C_FＣＳＶ) = "ＣＳＶ"
+            .mcntFPcolBColor(C_FＣＳＶ) = gcolBＣＳＶ
+            .mcntFPcolFColor(C_FＣＳＶ) = gcolFＣＳＶ
             '
             .mcntFPintF_FUNC(C_F担当) = False                                   ' ファンクション機能設定
             .mcntFPstrL_NAME(C_F担当) = "F1 "
@@ -370,12 +370,12 @@ Public Class mFrmSK5019
             .mcntHP_Disp()
             ' These override the copied flags. F3, C_F担当 (13) and C_F設定 (17) end up enabled here
             ' even though the panel was set with them False.
-            gFrmプリント範囲.Fkey(1) = True
-            gFrmプリント範囲.Fkey(3) = True
-            gFrmプリント範囲.Fkey(5) = True
-            gFrmプリント範囲.Fkey(6) = True
-            gFrmプリント範囲.Fkey(7) = True
-            gFrmプリント範囲.Fkey(8) = True
+            gFrmプリント範囲.Fkey(C_F終了) = True
+            gFrmプリント範囲.Fkey(C_F中止) = True
+            gFrmプリント範囲.Fkey(C_F印刷) = True
+            gFrmプリント範囲.Fkey(C_F即印刷) = True
+            gFrmプリント範囲.Fkey(C_FＰＤＦ) = True
+            gFrmプリント範囲.Fkey(C_FＣＳＶ) = True
             gFrmプリント範囲.Fkey(C_F担当) = True
             gFrmプリント範囲.Fkey(C_F設定) = True
             gFrmプリント範囲.subFkey_Function()
@@ -1652,8 +1652,8 @@ Public Class mFrmSK5019
     End Sub
 
     ''' <summary>
-    ''' Raised by the print form for each function key. e is the key number: 1, 5 to 8, C_F担当 or
-    ''' C_F設定.
+    ''' Raised by the print form for each function key. e is the key number: C_F終了, C_F印刷 to
+    ''' C_FＣＳＶ, C_F担当 or C_F設定.
     ''' </summary>
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
         '==========================================================================
@@ -1694,13 +1694,13 @@ Public Class mFrmSK5019
                 mFrmSK5019_設定.Dispose()
                 mFrmSK5019_設定 = Nothing
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(1)
-            Case 1          '//　Ｆ１
+            Case C_F終了          '//　Ｆ１
                 ' The staff code entered on the print form is kept so that FormClosed writes it to
                 ' the settings.
                 glngIni担当者 = gFrmプリント範囲.glngIni担当者
                 gFrmプリント範囲.Close()
                 Me.Close()
-            Case 5          '//　Ｆ５
+            Case C_F印刷          '//　Ｆ５
                 If fnc実行条件チェック() = True Then
                     '処理実行
                     subプリント実行処理()
@@ -1714,7 +1714,7 @@ Public Class mFrmSK5019
                         mFrmPrt = Nothing
                     End If
                 End If
-            Case 6          '//　Ｆ６
+            Case C_F即印刷          '//　Ｆ６
                 If fnc実行条件チェック() = True Then
                     '処理実行
                     subプリント実行処理()
@@ -1744,7 +1744,7 @@ Public Class mFrmSK5019
                         '-------------------------------------------------------------------
                     End If
                 End If
-            Case 7          '//　Ｆ７
+            Case C_FＰＤＦ          '//　Ｆ７
                 '-------------------------------------------------------------------
                 If fnc実行条件チェック() = True Then
                     '処理実行
@@ -1773,7 +1773,7 @@ Public Class mFrmSK5019
                         End With
                     End If
                 End If
-            Case 8          '//　Ｆ８
+            Case C_FＣＳＶ          '//　Ｆ８
                 '-------------------------------------------------------------------
                 If fnc実行条件チェック() = True Then
                     '処理実行
