@@ -1799,15 +1799,15 @@ Public Class mFrmSK5019
     '******************************************************************************
     Private Function fnc実行条件チェック() As Boolean
 
-        ' Checks run before any output key. Returns False with message number 17 (C_F設定) when the
-        ' print form reports an input error, or when neither 個別店舗 nor 店舗合計 is checked, since then
-        ' no row would reach gdtbMain.
+        ' Checks run before any output key. Returns False with message number 17 when the print
+        ' form reports an input error, or when neither 個別店舗 nor 店舗合計 is checked, since then no
+        ' row would reach gdtbMain.
         fnc実行条件チェック = True
 
         With gFrmプリント範囲                      '//　Ｆ５表示，Ｆ６即印字，Ｆ７ＰＤＦ，Ｆ８ＣＳＶ
             If .mblnERR_On = True Then
                 With gobjCommDB
-                    If .FncGET_MSG(C_F設定, C_F設定) = True Then
+                    If .FncGET_MSG(17, 17) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1  '   メッセージ初期値設定
                     End If
                 End With
@@ -1818,7 +1818,7 @@ Public Class mFrmSK5019
             If .chk1_1.Checked = False And _
                .chk1_2.Checked = False Then
                 With gobjCommDB
-                    If .FncGET_MSG(C_F設定, C_F設定) = True Then
+                    If .FncGET_MSG(17, 17) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1  '   メッセージ初期値設定
                     End If
                 End With
@@ -2483,9 +2483,9 @@ Public Class mFrmSK5019
                 If CLng(gFrmプリント範囲.txt商品From.Text) = 0 And
                     CLng(gFrmプリント範囲.txt商品To.Text) >= 9999999999999 Then
                 Else
-                    .gPara基本(C_得意先).blnWhereFlag = True       '   Where文の設定 ( ﾌﾗｸﾞ)
-                    .gPara基本(C_得意先).lngFrom = CLng(gFrmプリント範囲.txt商品From.Text)          ' FT    商品ｺｰﾄﾞ
-                    .gPara基本(C_得意先).lngTo = CLng(gFrmプリント範囲.txt商品To.Text)           ' To
+                    .gPara基本(10).blnWhereFlag = True       '   Where文の設定 ( ﾌﾗｸﾞ)
+                    .gPara基本(10).lngFrom = CLng(gFrmプリント範囲.txt商品From.Text)          ' FT    商品ｺｰﾄﾞ
+                    .gPara基本(10).lngTo = CLng(gFrmプリント範囲.txt商品To.Text)           ' To
                 End If
             End If
             '------------------------------------------------------
@@ -2503,9 +2503,9 @@ Public Class mFrmSK5019
                 If CLng(gFrmプリント範囲.txt得意先From.Text) = 0 And
                     CLng(gFrmプリント範囲.txt得意先To.Text) >= 9999999999999 Then
                 Else
-                    .gPara基本(C_クラス).blnWhereFlag = True       '   Where文の設定 ( ﾌﾗｸﾞ)
-                    .gPara基本(C_クラス).lngFrom = CLng(gFrmプリント範囲.txt得意先From.Text)          ' FT    得意先ｺｰﾄﾞ
-                    .gPara基本(C_クラス).lngTo = CLng(gFrmプリント範囲.txt得意先To.Text)           ' To
+                    .gPara基本(12).blnWhereFlag = True       '   Where文の設定 ( ﾌﾗｸﾞ)
+                    .gPara基本(12).lngFrom = CLng(gFrmプリント範囲.txt得意先From.Text)          ' FT    得意先ｺｰﾄﾞ
+                    .gPara基本(12).lngTo = CLng(gFrmプリント範囲.txt得意先To.Text)           ' To
                 End If
             End If
             '------------------------------------------------------
@@ -2523,9 +2523,9 @@ Public Class mFrmSK5019
                 If CLng(gFrmプリント範囲.txtレポートFrom.Text) = 0 And
                     CLng(gFrmプリント範囲.txtレポートTo.Text) >= 9999 Then
                 Else
-                    .gPara基本(C_レジ).blnWhereFlag = True       '   Where文の設定 ( ﾌﾗｸﾞ)
-                    .gPara基本(C_レジ).lngFrom = CLng(gFrmプリント範囲.txtレポートFrom.Text)          ' FT    ﾚﾎﾟｰﾄ番号
-                    .gPara基本(C_レジ).lngTo = CLng(gFrmプリント範囲.txtレポートTo.Text)           ' To
+                    .gPara基本(15).blnWhereFlag = True       '   Where文の設定 ( ﾌﾗｸﾞ)
+                    .gPara基本(15).lngFrom = CLng(gFrmプリント範囲.txtレポートFrom.Text)          ' FT    ﾚﾎﾟｰﾄ番号
+                    .gPara基本(15).lngTo = CLng(gFrmプリント範囲.txtレポートTo.Text)           ' To
                 End If
             End If
             '------------------------------------------------------
@@ -2643,7 +2643,7 @@ Public Class mFrmSK5019
 
             '------------------------------------------------------------
             '   메세지선언(실행준비중입니다.)
-            .CntFP.mcntFPintPbar(0) = C_得意先
+            .CntFP.mcntFPintPbar(0) = 10
             .CntFP.mcntFPintPbar(1) = 1
             .CntFP.cntsubFP_Disp(6)
             With gobjCommDB
@@ -2957,7 +2957,7 @@ Public Class mFrmSK5019
 
             '-------------------------------------------------------------------------------------------
 
-            .CntFP.mcntFPintPbar(1) = C_得意先
+            .CntFP.mcntFPintPbar(1) = 10
             .CntFP.cntsubFP_Disp(6)
 
             Dim dtvSort1 As DataView
@@ -2979,9 +2979,8 @@ Public Class mFrmSK5019
             '   対象データなし
             If mdecRec_Cnt = 0 Then
                 With gobjCommDB
-                    ' C_レジ (15) is used here only as a message number, for the no-data message.
                     ' Focus returns to the store field when it is editable, otherwise to the date.
-                    If .FncGET_MSG(C_レジ, C_レジ) Then
+                    If .FncGET_MSG(15, 15) Then
                         MsgBox(.mstrMsg_1)
                     End If
                 End With
