@@ -203,7 +203,7 @@ Public Class mFrmSK5019
         If gintIni処理店舗 <> 99999 Then
             ' With a fixed processing store (any value but 99999) the store item gets no To field
             ' and the cursor starts on the date. With 99999 the store range stays editable.
-            gFrmプリント範囲.gudt項目Data(1).mintToTxtFlag = 0
+            gFrmプリント範囲.gudt項目Data(C_店舗).mintToTxtFlag = 0
             gFrmプリント範囲.txt日付From.SelectAll()
         End If
 
@@ -381,10 +381,10 @@ Public Class mFrmSK5019
             gFrmプリント範囲.subFkey_Function()
             ' Default state: both 個別店舗 and 店舗合計 checked, 店別 selected. fnc実行条件チェック refuses to run
             ' when neither check box is on.
-            gFrmプリント範囲.gudtチェックボックス項目Data(1).mblnchkNm1_Chk = True                    ' 個別店舗
-            gFrmプリント範囲.gudtチェックボックス項目Data(1).mblnchkNm2_Chk = True                    ' 店舗合計
+            gFrmプリント範囲.gudtチェックボックス項目Data(C_チェック1).mblnchkNm1_Chk = True                    ' 個別店舗
+            gFrmプリント範囲.gudtチェックボックス項目Data(C_チェック1).mblnchkNm2_Chk = True                    ' 店舗合計
 
-            gFrmプリント範囲.gudtラジオボックス項目Data(1).mblnchkNm1_Chk = True                    ' 店別
+            gFrmプリント範囲.gudtラジオボックス項目Data(C_ラジオ1).mblnchkNm1_Chk = True                    ' 店別
         End With
         '-----------------------------------------------------------------------------------------------
         subCommand_処理()
