@@ -296,12 +296,10 @@ Module ModSK5019_Main
         ' Always returns a String, never Nothing: the store name, the message text from
         ' FncGET_MSG, or an empty string if both lookups fail.
         Dim strTEMP As String
-        Dim clsTENPO As clsTENPO.mclsTENPO
         Dim blnRtn As Boolean
 
         strTEMP = ""
-        clsTENPO = gobjTenpo
-        With clsTENPO
+        With gobjTenpo
             .mintKAISYA = gintIni会社
             .mintCD = intCd
             ' The company code comes from gintIni会社, so the settings must be loaded before the
@@ -332,12 +330,10 @@ Module ModSK5019_Main
     ''' </summary>
     Public Function gFnc担当者名称取得(ByVal lngCd As Long) As String
         Dim strTEMP As String
-        Dim clsTANTO As clsTANTO.mclsTANTO
         Dim blnRtn As Boolean
 
         strTEMP = ""
-        clsTANTO = gobjTanto
-        With clsTANTO
+        With gobjTanto
             .mintKAISYA = gintIni会社
             .mlngCD = lngCd
             blnRtn = .fncTANTO_Check()

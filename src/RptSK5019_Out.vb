@@ -573,16 +573,10 @@ Public Class RptSK5019_Out
     ''' and 2 lists staff within each store.
     ''' </summary>
     Private Sub RptSK5019_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
-        Dim intColCount As Integer = gdtbMain.Columns.Count
-
         Dim drMain As DataRow     'Mainテーブル用のデータロウ
-        Dim key() As Object = New Object(0) {}  '検索キー
         Dim key2() As Object = New Object(1) {}  '検索キー
         Dim dr As DataRow
         Dim decKyaku As Decimal
-        ' This local i hides the shading counter field of the same name, so fetching a row never
-        ' changes the shading.
-        Dim i As Integer = 0
 
         ' mintI indexes gdtbMain and only moves forward. Once it passes the last row, EOF ends the
         ' data; an empty table ends the report on the first call. Only the field initializer sets
@@ -793,7 +787,6 @@ Public Class RptSK5019_Out
     End Sub
     Private Sub Detail_Format(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Detail.Format
         'レコードの色をスライド
-        Dim strName_J As Color
         If gintRbnFlag = C_店別 Then
             Me.Detail.AddBookmark("(店舗：" & txtCD.Text & ")" & txtNM.Text)
         ElseIf gintRbnFlag = C_担当者別 Then
@@ -807,9 +800,7 @@ Public Class RptSK5019_Out
         If (i Mod 2 = 0) Then
             Me.Detail.BackColor = System.Drawing.Color.Gainsboro
         Else
-            ' strName_J is never assigned, so it holds Color.Empty, the default value of the Color
-            ' structure.
-            Me.Detail.BackColor = strName_J
+            Me.Detail.BackColor = Color.Empty
         End If
         i = i + 1
     End Sub

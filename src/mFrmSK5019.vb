@@ -997,7 +997,6 @@ Public Class mFrmSK5019
     '   ＣＳＶ書出し処理
     '******************************************************************************
     Private Sub subＣＳＶ書出処理()
-        Dim strFlieName As String
         Dim intStatus As Integer
         '
         With gobjCommDB
@@ -1027,7 +1026,6 @@ Public Class mFrmSK5019
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
         gobjCommDB.pfcCSV_Write_Main()
         '
-        strFlieName = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
         ' Lines are written only on status 0: the head line, then the column titles, then one line
         ' per gdtbMain row. Other statuses only show a message: 21 for retry, 22 for cancel, 20
@@ -1148,12 +1146,7 @@ Public Class mFrmSK5019
     '   ＣＳＶ　明細行書出し
     '******************************************************************************
     Private Function fncCSV_Write_Item() As Boolean
-        Dim intColCnt As Integer = gdtbMain.Columns.Count
         Dim intCnt As Integer = 0
-        Dim objWork1(0) As Object
-        Dim objWork2(0) As Object
-        Dim objWork3(0) As Object
-        Dim objWork4(0) As Object
 
         ' The progress maximum is the row count, and the bar advances once per row written.
         gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gdtbMain.Rows.Count
@@ -1433,7 +1426,6 @@ Public Class mFrmSK5019
 
     Private Sub subRowData_Syori_Kyaku(ByVal intTYpe As Integer, ByVal dROW As DataRow)
         Dim objKey(1) As Object
-        Dim objWork(0) As Object
         gItemData.intTENPO = CInt(dROW("TENPO"))
         ' In 店別 the staff key is forced to 99999 whatever the query returned, so every count for a
         ' store lands on one row.
@@ -1528,7 +1520,6 @@ Public Class mFrmSK5019
         ElseIf gintRbnFlag = C_担当者別 Then
             ReDim objKey(1)
         End If
-        Dim objWork(0) As Object
         If gintRbnFlag = C_店別 Then
             gItemData.intTENPO = CInt(dROW("GTENPO"))
         ElseIf gintRbnFlag = C_担当者別 Then
@@ -2561,10 +2552,8 @@ Public Class mFrmSK5019
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         gobjCommDB.pfcCSV_Write_Main()
         '
-        Dim strFlieName As String
         Dim intStatus As Integer
         '
-        strFlieName = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
         If intStatus = 0 Then       '   PASS = 0 , RETRY = 1 , CANCEL = 2
             With gobjCommDB
