@@ -18,7 +18,7 @@ Public Class RptSK5019_Out
     Private Row_Main As DataRow
 
 
-    Private i As Integer = 1
+    Private mintShadeCnt As Integer = 1
     Private mintGyo As Integer
     Private mintDataMax As Integer
     ''' <summary>
@@ -547,7 +547,7 @@ Public Class RptSK5019_Out
         Fields.Add("TENPO_CD")
         Fields.Add("TENPO_NM")
 
-        i = 0
+        mintShadeCnt = 0
         mintPage = 0
         mintGyo = 0
         mbln1LinePrint = True
@@ -572,7 +572,7 @@ Public Class RptSK5019_Out
     ''' computes the ratio and the average for each of the four periods. gintRbnFlag 1 lists stores,
     ''' and 2 lists staff within each store.
     ''' </summary>
-    Private Sub RptSK5019_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
+    Private Sub RptSK5019_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
         Dim drMain As DataRow     'Mainテーブル用のデータロウ
         Dim key2() As Object = New Object(1) {}  '検索キー
         Dim dr As DataRow
@@ -797,12 +797,12 @@ Public Class RptSK5019_Out
 
         ' Even counts get Gainsboro. The first row after DataInitialize or after a store footer is
         ' therefore always shaded, and rows alternate from there.
-        If (i Mod 2 = 0) Then
+        If (mintShadeCnt Mod 2 = 0) Then
             Me.Detail.BackColor = System.Drawing.Color.Gainsboro
         Else
             Me.Detail.BackColor = Color.Empty
         End If
-        i = i + 1
+        mintShadeCnt = mintShadeCnt + 1
     End Sub
 
     Private Sub subヘッダー項目設定処理()
@@ -1269,7 +1269,7 @@ Public Class RptSK5019_Out
 
         ' This restarts the shading counter, so the first detail row after each store footer is
         ' shaded again.
-        i = 0
+        mintShadeCnt = 0
 
     End Sub
 
