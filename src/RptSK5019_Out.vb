@@ -574,7 +574,7 @@ Public Class RptSK5019_Out
     ''' </summary>
     Private Sub RptSK5019_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
         Dim drMain As DataRow     'Mainテーブル用のデータロウ
-        Dim key2() As Object = New Object(1) {}  '検索キー
+        Dim key2(1) As Object  '検索キー
         Dim dr As DataRow
         Dim decKyaku As Decimal
 
@@ -1152,7 +1152,7 @@ Public Class RptSK5019_Out
     Private Sub GrpFTENPO_Format(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GrpFTENPO.Format
 
         Dim decKyaku As Decimal
-        Dim key2() As Object = New Object(1) {}  '検索キー
+        Dim key2(1) As Object  '検索キー
         Dim dr As DataRow
 
         decKyaku = 0
